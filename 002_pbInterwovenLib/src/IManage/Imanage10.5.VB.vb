@@ -6,7 +6,7 @@ Namespace IManage
 ''' The GUID has to match the server library's identifier for this interface. If it does not,
 ''' casting a server object to this type fails.
 ''' </summary>
-<System.Runtime.InteropServices.ComImport(), System.Runtime.InteropServices.Guid("E0A72865-9E79-4AA1-9574-25C6DED1DDC6"), System.Runtime.InteropServices.TypeIdentifier(), System.Runtime.InteropServices.InterfaceType(System.Runtime.InteropServices.ComInterfaceType.InterfaceIsIUnknown)> Public Interface IManDocumentFolder
+<System.Runtime.InteropServices.ComImport(), System.Runtime.InteropServices.Guid("E0A72865-9E79-4AA1-9574-25C6DED1DDC6"), System.Runtime.InteropServices.InterfaceType(System.Runtime.InteropServices.ComInterfaceType.InterfaceIsIUnknown)> Public Interface IManDocumentFolder
     Inherits IManFolder
 
     ' PROPERTY GET DispIDs
@@ -15,12 +15,12 @@ Namespace IManage
     ' PROPERTY GET/LET DispIDs
     <System.Runtime.InteropServices.DispId(1610743819)> Shadows Property Name() As <System.Runtime.InteropServices.MarshalAs(System.Runtime.InteropServices.UnmanagedType.BStr)> String
 End Interface
-<System.Runtime.InteropServices.ComImport(), System.Runtime.InteropServices.Guid("152F2873-35D3-483B-BF4C-80A5E8AECCEA"), System.Runtime.InteropServices.TypeIdentifier(), System.Runtime.InteropServices.InterfaceType(System.Runtime.InteropServices.ComInterfaceType.InterfaceIsIUnknown)> Public Interface IManDocuments
+<System.Runtime.InteropServices.ComImport(), System.Runtime.InteropServices.Guid("152F2873-35D3-483B-BF4C-80A5E8AECCEA"), System.Runtime.InteropServices.InterfaceType(System.Runtime.InteropServices.ComInterfaceType.InterfaceIsIUnknown)> Public Interface IManDocuments
     Inherits IManContents
 
     Function AddDocumentReference(<System.Runtime.InteropServices.[In](), System.Runtime.InteropServices.MarshalAs(System.Runtime.InteropServices.UnmanagedType.Interface)> ByVal Target As IManDocument) As <System.Runtime.InteropServices.MarshalAs(System.Runtime.InteropServices.UnmanagedType.Interface)> IManContent
 End Interface
-<System.Runtime.InteropServices.ComImport(), System.Runtime.InteropServices.Guid("18C74385-6359-4E47-9F12-A79454122EF3"), System.Runtime.InteropServices.TypeIdentifier(), System.Runtime.InteropServices.InterfaceType(System.Runtime.InteropServices.ComInterfaceType.InterfaceIsIUnknown)> Public Interface IManFolder
+<System.Runtime.InteropServices.ComImport(), System.Runtime.InteropServices.Guid("18C74385-6359-4E47-9F12-A79454122EF3"), System.Runtime.InteropServices.InterfaceType(System.Runtime.InteropServices.ComInterfaceType.InterfaceIsIUnknown)> Public Interface IManFolder
     Inherits IManObject
     ' PROPERTY GET/LET DispIDs
     <System.Runtime.InteropServices.DispId(1610743819)> Property Name() As <System.Runtime.InteropServices.MarshalAs(System.Runtime.InteropServices.UnmanagedType.BStr)> String
@@ -28,7 +28,7 @@ End Interface
     ' PROPERTY GET DispIDs
     <System.Runtime.InteropServices.DispId(1610743827)> ReadOnly Property SubFolders() As <System.Runtime.InteropServices.MarshalAs(System.Runtime.InteropServices.UnmanagedType.Interface)> IManFolders
 End Interface
-<System.Runtime.InteropServices.ComImport(), System.Runtime.InteropServices.TypeIdentifier(), System.Runtime.InteropServices.InterfaceType(System.Runtime.InteropServices.ComInterfaceType.InterfaceIsIUnknown), System.Runtime.InteropServices.Guid("199A4B65-9600-49B8-BECB-29AD3CF56F37")> Public Interface IManFolders
+<System.Runtime.InteropServices.ComImport(), System.Runtime.InteropServices.InterfaceType(System.Runtime.InteropServices.ComInterfaceType.InterfaceIsIUnknown), System.Runtime.InteropServices.Guid("199A4B65-9600-49B8-BECB-29AD3CF56F37")> Public Interface IManFolders
     Inherits IManObject
     ' PROPERTY GET DispIDs
     <System.Runtime.InteropServices.DispId(1610743809)> ReadOnly Property Count() As Integer
@@ -37,7 +37,7 @@ End Interface
     ' METHOD DispIDs
     Function ItemByIndex(<System.Runtime.InteropServices.[In]()> ByVal Index As Integer) As <System.Runtime.InteropServices.MarshalAs(System.Runtime.InteropServices.UnmanagedType.Interface)> IManFolder
 End Interface
-<System.Runtime.InteropServices.ComImport(), System.Runtime.InteropServices.TypeIdentifier(), System.Runtime.InteropServices.Guid("CF92316D-5670-4934-9067-767C91214F1A"), System.Runtime.InteropServices.InterfaceType(System.Runtime.InteropServices.ComInterfaceType.InterfaceIsIUnknown)> Public Interface IManProfileError
+<System.Runtime.InteropServices.ComImport(), System.Runtime.InteropServices.Guid("CF92316D-5670-4934-9067-767C91214F1A"), System.Runtime.InteropServices.InterfaceType(System.Runtime.InteropServices.ComInterfaceType.InterfaceIsIUnknown)> Public Interface IManProfileError
     Inherits IManObject
     ' PROPERTY GET DispIDs
     <System.Runtime.InteropServices.DispId(1610743808)> ReadOnly Property AttribID() As IManage.imProfileAttributeID
@@ -46,7 +46,7 @@ End Interface
 
     <System.Runtime.InteropServices.DispId(1610743810)> ReadOnly Property Description() As <System.Runtime.InteropServices.MarshalAs(System.Runtime.InteropServices.UnmanagedType.BStr)> String
 End Interface
-<System.Runtime.InteropServices.ComImport(), System.Runtime.InteropServices.TypeIdentifier(), System.Runtime.InteropServices.Guid("2E993315-0F07-45DE-A04F-A01A518197FE"), System.Runtime.InteropServices.InterfaceType(System.Runtime.InteropServices.ComInterfaceType.InterfaceIsIUnknown)> Public Interface IManProfileErrors
+<System.Runtime.InteropServices.ComImport(), System.Runtime.InteropServices.Guid("2E993315-0F07-45DE-A04F-A01A518197FE"), System.Runtime.InteropServices.InterfaceType(System.Runtime.InteropServices.ComInterfaceType.InterfaceIsIUnknown)> Public Interface IManProfileErrors
     Inherits IManObject
 
     ''' <summary>
@@ -55,7 +55,7 @@ End Interface
     ''' </summary>
     Function GetEnumerator() As <System.Runtime.InteropServices.MarshalAs(System.Runtime.InteropServices.UnmanagedType.CustomMarshaler, MarshalType:="System.Runtime.InteropServices.CustomMarshalers.EnumeratorToEnumVariantMarshaler, CustomMarshalers, Version=4.0.0.0, Culture=neutral, PublicKeyToken=b03f5f7f11d50a3a")> System.Collections.IEnumerator
 End Interface
-<System.Runtime.InteropServices.ComImport(), System.Runtime.InteropServices.Guid("28E58F1A-5936-4178-BA30-FD85571AA739"), System.Runtime.InteropServices.TypeIdentifier(), System.Runtime.InteropServices.InterfaceType(System.Runtime.InteropServices.ComInterfaceType.InterfaceIsIUnknown)> Public Interface IManSessions
+<System.Runtime.InteropServices.ComImport(), System.Runtime.InteropServices.Guid("28E58F1A-5936-4178-BA30-FD85571AA739"), System.Runtime.InteropServices.InterfaceType(System.Runtime.InteropServices.ComInterfaceType.InterfaceIsIUnknown)> Public Interface IManSessions
     Inherits IManObject
 
     Function Add(<System.Runtime.InteropServices.[In](), System.Runtime.InteropServices.MarshalAs(System.Runtime.InteropServices.UnmanagedType.BStr)> ByVal ServerName As String) As <System.Runtime.InteropServices.MarshalAs(System.Runtime.InteropServices.UnmanagedType.Interface)> IManSession
@@ -65,7 +65,7 @@ End Interface
 ''' imCheckinReplaceProfileOnly = 4. Inserting or reordering a member changes the number sent to the
 ''' server.
 ''' </summary>
-<System.Runtime.InteropServices.TypeIdentifier("cf424ca8-866f-45bf-be09-a239048a3dbd", "IManage.imCheckinDisposition")> Public Enum imCheckinDisposition
+Public Enum imCheckinDisposition
     imCheckinNewVersion
     imCheckinNewDocument
     imCheckinReplaceOriginal
@@ -75,7 +75,7 @@ End Enum
 ''' <summary>
 ''' imDontKeepCheckedOut is 0 and imKeepCheckedOut is 1.
 ''' </summary>
-<System.Runtime.InteropServices.TypeIdentifier("cf424ca8-866f-45bf-be09-a239048a3dbd", "IManage.imCheckinOptions")> Public Enum imCheckinOptions
+Public Enum imCheckinOptions
     imDontKeepCheckedOut
     imKeepCheckedOut
 End Enum
@@ -83,7 +83,7 @@ End Enum
 ''' Most values here are implicit, so inserting a member shifts every later value up to the next
 ''' explicit one. For example, imProfileCustom1 is 25 and imProfileCustom30 is 54.
 ''' </summary>
-<System.Runtime.InteropServices.TypeIdentifier("cf424ca8-866f-45bf-be09-a239048a3dbd", "IManage.imProfileAttributeID")> Public Enum imProfileAttributeID
+Public Enum imProfileAttributeID
     imProfileDatabase
     imProfileDocNum
     imProfileVersion
@@ -204,7 +204,7 @@ End Enum
     imProfileSystemModifyDate
     imProfileRestorable
 End Enum
-<System.Runtime.InteropServices.TypeIdentifier("cf424ca8-866f-45bf-be09-a239048a3dbd", "IManage.imProfileErrorCode")> Public Enum imProfileErrorCode
+Public Enum imProfileErrorCode
     ''' <summary>
     ''' The codes start at 1 and run to imFieldErrorRelation = 4, so 0 has no named member.
     ''' </summary>
@@ -213,7 +213,7 @@ End Enum
     imErrorItemInvalid
     imFieldErrorRelation
 End Enum
-<System.Runtime.InteropServices.TypeIdentifier("cf424ca8-866f-45bf-be09-a239048a3dbd", "IManage.imSearchAttributeType")> Public Enum imSearchAttributeType
+Public Enum imSearchAttributeType
     ''' <summary>
     ''' The values run from 1 to 4. 0 has no named member.
     ''' </summary>
@@ -222,7 +222,7 @@ End Enum
     imSearchBoth
     imSearchExactMatch
 End Enum
-<System.Runtime.InteropServices.TypeIdentifier("cf424ca8-866f-45bf-be09-a239048a3dbd", "IManage.imSearchEnabledDisabled")> Public Enum imSearchEnabledDisabled
+Public Enum imSearchEnabledDisabled
     ''' <summary>
     ''' The named values are 1024, 2048 and 0.
     ''' </summary>

@@ -118,7 +118,7 @@ Public Class ComClass
     End Function
 
     Function GetInternalErrorCode(ByVal inErrorCode As String) As String Implements InterfaceClass.GetInternalErrorCode
-        Return GetInternalErrorCode(inErrorCode)
+        Return TranslateInternalErrorCode(inErrorCode)
     End Function
     Public Function CheckInFiles() As Boolean Implements InterfaceClass.CheckInFiles
         Try

@@ -243,6 +243,7 @@ Public Class MainClass
 
         'mark that we want to use a workspace
         bUseWorkspace = False
+        bFolderNotInUse = False
 
 
         vUseDMS = gdatabase
@@ -1139,6 +1140,7 @@ FileDocToFolder:
 
         'mark that we want to use a workspace
         bUseWorkspace = False
+        bFolderNotInUse = False
 
         ' metadataarray must already hold the parsed lines, because this routine never reads the
         ' metadata file itself.
@@ -2140,6 +2142,7 @@ FileDocToFolder:
                 If errorvalue = 200 Then
 
                     arrayindex = 1
+                    ReDim metadataarray(42)
 
                     Dim sLine As String
 

@@ -212,7 +212,11 @@ Module SharedModule
     ' inReportStatus = 0 info
     ' inReportStatus = 1 fatal
     ' 
-    Friend Sub WriteReport(ByVal inText As String, ByVal inReportStatus As Integer)
+    Friend Enum enumReportErrorType
+        Info = 0
+        [Error] = 1
+    End Enum
+    Friend Sub WriteReport(ByVal inText As String, Optional ByVal inReportStatus As Integer = enumReportErrorType.Info)
         ' define variable
         Dim aWriteStream As IO.StreamWriter
         Dim b As Boolean = True
