@@ -1865,6 +1865,7 @@ Partial Public Class ComClass
             For j = 0 To _ELLERA_PBFILESARRAY.Count - 1
                 WriteLogFiles("Processing file number: " & j + 1, ERRORTYPE.LOG, LOGFILETYPES.IMPORTER)
                 sFolderCollection = ""
+                iItemCounter = 0
                 If AddTheChesee(_ELLERA_PBFILESARRAY.Item(j)) Then
                     'file to process using the value coming from pb file
                     If inImportDocumentStatus <> DOCUMENTSTATUS.COMPLETE Then
@@ -2066,13 +2067,13 @@ Partial Public Class ComClass
             Case LCase(ModerationStatusType.Approved.ToString())
                 Return ModerationStatusType.Approved
             Case LCase(ModerationStatusType.Denied.ToString())
-                Return ModerationStatusType.Approved
+                Return ModerationStatusType.Denied
             Case LCase(ModerationStatusType.Draft.ToString())
-                Return ModerationStatusType.Approved
+                Return ModerationStatusType.Draft
             Case LCase(ModerationStatusType.Pending.ToString())
-                Return ModerationStatusType.Approved
+                Return ModerationStatusType.Pending
             Case LCase(ModerationStatusType.Scheduled.ToString())
-                Return ModerationStatusType.Approved
+                Return ModerationStatusType.Scheduled
         End Select
 
         Return ModerationStatusType.none
