@@ -981,7 +981,7 @@ Partial Public Class ComClass
                         WriteLogFiles("Validating file " & oFileInfo.Name & " with attribute(s): " & sFilePath.Replace(inRootPath, "").Replace(oFileInfo.Name, ""), ERRORTYPE.LOG, LOGFILETYPES.VALIDATOR)
 
                         'Validate path
-                        oRoots = sFilePath.Replace(inRootPath, "").Split("\"c)
+                        oRoots = sFilePath.Replace(inRootPath, "").Split("\"c, "/"c)
                         iEndCount = UBound(oRoots)
                         sConstructString = GetContactIdByClientCode(oRoots(0))
                         If sConstructString <> "" Then
@@ -1119,13 +1119,13 @@ Partial Public Class ComClass
                         Dim oFFileInfo As System.IO.FileInfo = New System.IO.FileInfo(sFilePath)
                         sConstructString = oFFileInfo.DirectoryName
                         sLastString = Replace(sFilePath, inRootPath, "").Replace(sValidatedDirectory, "")
-                        oRoots = sLastString.Split("\"c)
+                        oRoots = sLastString.Split("\"c, "/"c)
                         WriteLogFiles("Optimising directory..." & sConstructString, ERRORTYPE.LOG, LOGFILETYPES.VALIDATOR)
                         For iLoopBack = UBound(oRoots) - 1 To LBound(oRoots, 1) Step -1
                             iFileInFolder = System.IO.Directory.GetFiles(sConstructString).Count
                             If iFileInFolder = 0 Then
                                 System.IO.Directory.Delete(sConstructString)
-                                sConstructString = sConstructString.Replace("\" & oRoots(iLoopBack), "")
+                                sConstructString = sConstructString.Replace(IO.Path.DirectorySeparatorChar & oRoots(iLoopBack), "")
                             End If
                         Next
                     Catch ex As Exception
