@@ -11,8 +11,8 @@ Public Class SharePointTests
         _oSites = oSites
     End Sub
 
-    Private Function SignedIn() As ComClass
-        Dim oCom As New ComClass
+    Private Function SignedIn() As ComInterface
+        Dim oCom As ComInterface = New ComClass
         Assert.Equal("SP200", oCom.InitializedSPLogin(SharePointStandIns.Site, SharePointStandIns.User, SharePointStandIns.Password))
         Return oCom
     End Function
@@ -40,7 +40,7 @@ Public Class SharePointTests
     <Fact>
     Public Sub InitializedSPLogin_signs_in_and_a_wrong_password_is_SP401()
         SignedIn()
-        Assert.Equal("SP401", New ComClass().InitializedSPLogin(SharePointStandIns.Site, SharePointStandIns.User, "wrong"))
+        Assert.Equal("SP401", CType(New ComClass(), ComInterface).InitializedSPLogin(SharePointStandIns.Site, SharePointStandIns.User, "wrong"))
     End Sub
 
     <Fact>
@@ -59,7 +59,7 @@ Public Class SharePointTests
 
     <Fact>
     Public Sub CloudMeWithChesee_adds_a_second_copy_when_the_file_exists()
-        Dim oCom As ComClass = SignedIn()
+        Dim oCom As ComInterface = SignedIn()
         Directory.CreateDirectory(Path.Combine(_oSites.Library, "Twice"))
         Assert.Equal("SP200", oCom.CloudMeWithChesee(Document("c.pdf"), "/Twice", False, False))
         Assert.Equal("SP200", oCom.CloudMeWithChesee(Document("c.pdf"), "/Twice", False, False))
@@ -70,7 +70,7 @@ Public Class SharePointTests
     Public Sub CloudMeWithALot_uploads_each_pb_file_and_backs_both_up()
         Dim sBackup As String = Directory.CreateDirectory(Path.Combine(_sWork, "backup")).FullName
         PbFile(Document("d.pdf"), "Client2", "Letters")
-        Dim oCom As ComClass = SignedIn()
+        Dim oCom As ComInterface = SignedIn()
         oCom.SetPBFilesBackupFolder(sBackup)
         Assert.Equal("SP200", oCom.CloudMeWithALot(_sWork))
         Assert.True(File.Exists(Path.Combine(_oSites.Library, "Client2/Letters/d.pdf")))
@@ -97,6 +97,6 @@ Public Class SharePointTests
 
     <Fact>
     Public Sub GetSPErrorMessage_names_the_code()
-        Assert.Equal("UnAuthorisesd", New ComClass().GetSPErrorMessage("SP401"))
+        Assert.Equal("UnAuthorisesd", CType(New ComClass(), ComInterface).GetSPErrorMessage("SP401"))
     End Sub
 End Class
