@@ -13,14 +13,13 @@ namespace SqlServerStandIn
     {
         public byte Code;
         public int Len;          // fixed length, byte length or (USHORT types) maximum length; 0xFFFF = PLP (max)
-        public byte Prec, Scale;
         public byte[] Collation;
 
         // SQL_Latin1_General_CP1_CI_AS
         public static readonly byte[] DefaultCollation = { 0x09, 0x04, 0xD0, 0x00, 0x34 };
         static readonly Dictionary<byte, int> Fixed = new Dictionary<byte, int> {
             { 0x1F, 0 }, { 0x30, 1 }, { 0x32, 1 }, { 0x34, 2 }, { 0x38, 4 }, { 0x7F, 8 }, { 0x3A, 4 },
-            { 0x3B, 4 }, { 0x3C, 8 }, { 0x3D, 8 }, { 0x3E, 8 }, { 0x7A, 4 } };
+            { 0x3B, 4 }, { 0x3D, 8 }, { 0x3E, 8 } };
         static readonly DateTime Epoch1900 = new DateTime(1900, 1, 1);
 
         bool UShortLen => Code == 0xA5 || Code == 0xAD || Code == 0xA7 || Code == 0xAF || Code == 0xE7 || Code == 0xEF;
@@ -32,12 +31,8 @@ namespace SqlServerStandIn
             if (Fixed.TryGetValue(t.Code, out t.Len)) return t;
             switch (t.Code)
             {
-                case 0x26: case 0x68: case 0x6D: case 0x6F: case 0x6E: case 0x24:
+                case 0x26: case 0x68: case 0x6D: case 0x6F:
                     t.Len = r.ReadByte(); break;
-                case 0x6A: case 0x6C:
-                    t.Len = r.ReadByte(); t.Prec = r.ReadByte(); t.Scale = r.ReadByte(); break;
-                case 0x28: break;
-                case 0x29: case 0x2A: case 0x2B: t.Scale = r.ReadByte(); break;
                 case 0xA5: case 0xAD: t.Len = r.ReadUInt16(); break;
                 case 0xA7: case 0xAF: case 0xE7: case 0xEF:
                     t.Len = r.ReadUInt16(); t.Collation = r.ReadBytes(5); break;
@@ -49,11 +44,9 @@ namespace SqlServerStandIn
         public void Write(BinaryWriter w)
         {
             w.Write(Code);
-            if (Fixed.ContainsKey(Code) || Code == 0x28) return;
-            if (Code == 0x29 || Code == 0x2A || Code == 0x2B) { w.Write(Scale); return; }
+            if (Fixed.ContainsKey(Code)) return;
             if (UShortLen) { w.Write((ushort)Len); if (IsText) w.Write(Collation ?? DefaultCollation); return; }
             w.Write((byte)Len);
-            if (Code == 0x6A || Code == 0x6C) { w.Write(Prec); w.Write(Scale); }
         }
 
         public object ReadValue(BinaryReader r)
@@ -87,31 +80,10 @@ namespace SqlServerStandIn
                     return b.Length == 4
                         ? Epoch1900.AddDays(BitConverter.ToUInt16(b, 0)).AddMinutes(BitConverter.ToUInt16(b, 2))
                         : Epoch1900.AddDays(BitConverter.ToInt32(b, 0)).AddMilliseconds(Math.Round(BitConverter.ToUInt32(b, 4) / 0.3));
-                case 0x3C: case 0x7A: case 0x6E:
-                    return (b.Length == 4 ? BitConverter.ToInt32(b, 0)
-                        : ((long)BitConverter.ToInt32(b, 0) << 32) | BitConverter.ToUInt32(b, 4)) / 10000m;
-                case 0x24: return new Guid(b);
-                case 0x6A: case 0x6C:
-                    var m = new byte[16];
-                    Array.Copy(b, 1, m, 0, Math.Min(12, b.Length - 1));
-                    return new decimal(BitConverter.ToInt32(m, 0), BitConverter.ToInt32(m, 4), BitConverter.ToInt32(m, 8), b[0] == 0, Scale);
-                case 0x28: return DateOf(b, 0);
-                case 0x29: return TimeOf(b, b.Length);
-                case 0x2A: case 0x2B: return DateOf(b, b.Length - 3 - (Code == 0x2B ? 2 : 0)).Add(TimeOf(b, b.Length - 3 - (Code == 0x2B ? 2 : 0)));
                 case 0xE7: case 0xEF: return Encoding.Unicode.GetString(b);
                 case 0xA7: case 0xAF: return Encoding.GetEncoding(28591).GetString(b);
                 default: return b;
             }
-        }
-
-        static DateTime DateOf(byte[] b, int at) => new DateTime(1, 1, 1).AddDays(b[at] | b[at + 1] << 8 | b[at + 2] << 16);
-
-        TimeSpan TimeOf(byte[] b, int n)
-        {
-            long v = 0;
-            for (int i = n - 1; i >= 0; i--) v = v << 8 | b[i];
-            for (int s = Scale; s < 7; s++) v *= 10;
-            return new TimeSpan(v);
         }
 
         // The type a result column of this CLR type is sent as; maxBytes is the longest value's size.
@@ -127,8 +99,7 @@ namespace SqlServerStandIn
         }
 
         public static byte[] TextBytes(object v) =>
-            v is byte[] b ? b : Encoding.Unicode.GetBytes(v is Guid g ? g.ToString().ToUpperInvariant()
-                : v is DateTime d ? d.ToString("yyyy-MM-dd HH:mm:ss.fff") : Convert.ToString(v, CultureInfo.InvariantCulture));
+            v is byte[] b ? b : Encoding.Unicode.GetBytes(v is DateTime d ? d.ToString("yyyy-MM-dd HH:mm:ss.fff") : Convert.ToString(v, CultureInfo.InvariantCulture));
 
         public void WriteValue(BinaryWriter w, object v)
         {
@@ -165,7 +136,6 @@ namespace SqlServerStandIn
                     o.Write((d.Date - Epoch1900).Days);
                     o.Write((uint)Math.Round(d.TimeOfDay.TotalMilliseconds * 0.3));
                     break;
-                case 0x24: o.Write(v is Guid g ? g.ToByteArray() : new Guid(Convert.ToString(v)).ToByteArray()); break;
                 default: throw new NotSupportedException("Returning TDS type 0x" + Code.ToString("X2") + " is not supported");
             }
             w.Write((byte)ms.Length); w.Write(ms.ToArray());

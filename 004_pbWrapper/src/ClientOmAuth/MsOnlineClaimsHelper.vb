@@ -34,12 +34,6 @@ Namespace ClientOmAuth
             End If
         End Sub
 
-        Public ReadOnly Property CookieContainer As CookieContainer
-            Get
-                Return _oCookies
-            End Get
-        End Property
-
         Public Sub clientContext_ExecutingWebRequest(ByVal sender As Object, ByVal e As WebRequestEventArgs)
             e.WebRequestExecutor.WebRequest.CookieContainer = _oCookies
         End Sub

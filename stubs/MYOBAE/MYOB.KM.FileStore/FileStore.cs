@@ -27,14 +27,9 @@ namespace MYOB.KM.Lib.FileStore.FileStoreServer
 {
     public class FileStoreClient : LocalFileStore.LocalFileStoreSystem
     {
-        private string server;
-        private int port, tries;
-
+        // The server is not rebuilt: the copy goes straight into the store folder.
         public void SetFileStoreServer(string server, int port, int tries)
         {
-            this.server = server;
-            this.port = port;
-            this.tries = tries;
         }
     }
 }
