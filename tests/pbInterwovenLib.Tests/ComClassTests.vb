@@ -20,7 +20,8 @@ Public Class ComClassTests
                  <user id="jsmith"/>
                  <database name="ACTIVE">
                      <lookup field="Custom1" id="C001"/><lookup field="Custom1" id="C002"/><lookup field="Custom1" id="C003"/>
-                     <lookup field="Custom1" id="C009" enabled="false"/>
+                     <lookup field="Custom1" id="C009" enabled="false"/><lookup field="Custom1" id="C004"/>
+                     <lookup field="Custom29" id="P29"/><lookup field="Custom30" id="P30"/>
                      <lookup field="Custom2" id="M01"/><lookup field="Custom2" id="M02"/>
                      <lookup field="Custom3" id="X1"/><lookup field="Custom3" id="X2"/>
                      <workspace name="Smith v Jones" Custom1="C001" Custom2="M01" Custom3="X1">
@@ -44,10 +45,11 @@ Public Class ComClassTests
     ' Writes a document and its metadata lines (a 17-character label, then the value) and returns
     ' the lines as the host passes them, element 0 empty.
     Private Function Meta(sName As String, sWorkspace As String, sFolder As String, Optional sCustom1 As String = "C001", Optional sCustom2 As String = "M01",
-                          Optional sCustom3 As String = "X1", Optional sOperator As String = "importer", Optional sCheckinAll As String = "") As String()
+                          Optional sCustom3 As String = "X1", Optional sOperator As String = "importer", Optional sCheckinAll As String = "",
+                          Optional sCustom29 As String = "", Optional sCustom30 As String = "") As String()
         Dim sDocument = Path.Combine(Watch, sName & ".pdf")
         File.WriteAllText(sDocument, sName)
-        Dim aValues = {sName, "jsmith", sOperator, "LETTER", "CORR", sDocument, sCustom1, sCustom2, sCustom3}.Concat(Enumerable.Repeat("", 28)).Concat({sWorkspace, sFolder, "", sCheckinAll})
+        Dim aValues = {sName, "jsmith", sOperator, "LETTER", "CORR", sDocument, sCustom1, sCustom2, sCustom3}.Concat(Enumerable.Repeat("", 25)).Concat({sCustom29, sCustom30, "", sWorkspace, sFolder, "", sCheckinAll})
         Dim aLines = aValues.Select(Function(v, i) ("Field" & (i + 1)).PadRight(17) & v).ToArray()
         File.WriteAllLines(sDocument & ".pbd", aLines)
         Return {""}.Concat(aLines).ToArray()
@@ -165,6 +167,43 @@ Public Class ComClassTests
         Assert.Empty(Store().Descendants("document"))
         Assert.Equal("1", CheckIn(Meta("b", "Smith v Jones", "Missing", sCheckinAll:="Y")))
         Assert.Empty(Store().Descendants("ref"))
+        Assert.Equal("2", CheckIn(Meta("c", "Smith v Jones", "Pleadings")))
+        Assert.Equal("2", Refs(Store().Descendants("folder").Single(Function(f) f.@name = "Pleadings")))
+    End Sub
+
+    <Fact>
+    Public Sub NoWorkspaceWithCheckinAllImportsWithoutAFolder()
+        Meta("a", "No such name", "Letters", sCustom1:="C004", sCheckinAll:="Y")
+        Assert.True(Host(True).CheckInFiles())
+        Assert.Equal("a", Store().Descendants("document").Single().@Description)
+        Assert.Empty(Store().Descendants("ref"))
+        Assert.Empty(Directory.GetFiles(Watch))
+    End Sub
+
+    <Fact>
+    Public Sub Custom29And30AreCheckedAgainstTheirOwnLookups()
+        Meta("a", "Smith v Jones", "Pleadings", sCustom29:="P29", sCustom30:="P30")
+        Host(True).CheckInFiles()
+        Assert.Equal("2", CheckIn(Meta("b", "Smith v Jones", "Pleadings", sCustom29:="P29", sCustom30:="P30")))
+        Assert.All(Store().Descendants("document"), Sub(d) Assert.Equal("P29 P30", d.@Custom29 & " " & d.@Custom30))
+        Assert.DoesNotContain("field is invalid", Log())
+    End Sub
+
+    <Fact>
+    Public Sub CheckInErrorKeepsTheMetadataFile()
+        Meta("a", "Smith v Jones", "Pleadings")
+        File.Delete(Path.Combine(Watch, "a.pdf"))
+        Host(True).CheckInFiles()
+        Assert.Contains("Reason: General checkin file error", Log())
+        Assert.Equal("a.pdf.pbd", Path.GetFileName(Directory.GetFiles(Watch).Single()))
+        Assert.Empty(Directory.GetFiles(Path.Combine(Root, "pbbackup")))
+    End Sub
+
+    <Fact>
+    Public Sub ProcessingErrorIsLogged()
+        File.WriteAllLines(Path.Combine(Watch, "long.pbd"), Enumerable.Repeat("Field            value", 50))
+        Host(True).CheckInFiles()
+        Assert.Contains("ProcessMETADATAFiles - error", Log())
     End Sub
 
     <Fact>
@@ -173,6 +212,7 @@ Public Class ComClassTests
         Assert.False(Host(True).CheckInFiles())
         Assert.Contains("Custom1 field is invalid", Log())
         Assert.Empty(Store().Descendants("document"))
+        Assert.Equal(2, Directory.GetFiles(Watch).Length)
         Assert.Equal("1", CheckIn(Meta("b", "Smith v Jones", "Pleadings", sCustom3:="X9")))
         Assert.Null(Store().Descendants("document").Single().@Custom3)
     End Sub
@@ -184,12 +224,19 @@ Public Class ComClassTests
         Assert.Empty(Store().Descendants("document"))
     End Sub
 
-    <Fact>
-    Public Sub WrongPasswordStopsTheAutomaticImport()
-        Ini("wrong")
+    <Theory>
+    <InlineData("wrong password", "Cannot contact WORKSITE")>
+    <InlineData("server down", "Cannot contact WORKSITE")>
+    <InlineData("no backup folder", "Cannot validate configuration entry")>
+    Public Sub FailureStopsTheAutomaticImport(sCase As String, sLogged As String)
+        Select Case sCase
+            Case "wrong password" : Ini("wrong")
+            Case "server down" : File.WriteAllText(StoreFile, "unreachable")
+            Case "no backup folder" : Directory.Delete(Path.Combine(Root, "docbackup"))
+        End Select
         Meta("a", "Smith v Jones", "Pleadings")
         Assert.False(Host(True).CheckInFiles())
-        Assert.Contains("Cannot contact WORKSITE", Log())
+        Assert.Contains(sLogged, Log())
         Assert.Equal(2, Directory.GetFiles(Watch).Length)
     End Sub
 

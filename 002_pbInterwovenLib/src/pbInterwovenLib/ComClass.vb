@@ -40,14 +40,14 @@ Public Class ComClass
             EventLog.WriteEntry(Assembly.GetExecutingAssembly.GetName.Name, "Interwoven import loading configuration " & CheckDirectory(sConfigurationIniPath) & "import.ini", EventLogEntryType.Information)
             If Not Directory.Exists(CheckDirectory(sConfigurationIniPath)) Then
                 Directory.CreateDirectory(CheckDirectory(sConfigurationIniPath))
-                AddDirectorySecurity(sConfigurationIniPath, "Everyone", FileSystemRights.FullControl, AccessControlType.Allow)
+                AddDirectorySecurity(sConfigurationIniPath, WindowsIdentity.GetCurrent.Name, FileSystemRights.FullControl, AccessControlType.Allow)
             End If
             If Not File.Exists(CheckDirectory(sConfigurationIniPath) & "import.ini") Then
                 Dim fs As FileStream = File.Open(CheckDirectory(sConfigurationIniPath) & "import.ini", FileMode.Create)
                 fs.Close()
 
                 AddFileSecurity(CheckDirectory(sConfigurationIniPath) & "import.ini", _
-                    "Everyone", FileSystemRights.FullControl, AccessControlType.Allow)
+                    WindowsIdentity.GetCurrent.Name, FileSystemRights.FullControl, AccessControlType.Allow)
 
                 EventLog.WriteEntry(Assembly.GetExecutingAssembly.GetName.Name, "Interwoven import configuration entry not found; New configuration file created.", EventLogEntryType.Information)
                 CreateNewConfigurationEntry()
@@ -133,7 +133,8 @@ Public Class ComClass
             DisplayLog()
 
         Catch ex As Exception
-
+            WriteReport("Interwoven import encounter error in CheckInFiles, error: " & ex.Message, enumReportErrorType.Error)
+            Return False
         End Try
 
         Return True

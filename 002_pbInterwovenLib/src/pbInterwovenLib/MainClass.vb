@@ -3,8 +3,8 @@ Imports System.IO
 Namespace pbInterwovenLib
 ''' <summary>
 ''' Coordinates the import through shared fields rather than return values. internalStatus uses 0
-''' ok, 4 login failed, 5 bad metadata or profile, 7 database not found, 8 no session and 9 nothing
-''' to import. errorvalue uses 200 ok, 201 check-in error, 202 workspace not found, 204 no
+''' ok, 2 configuration not valid, 4 login failed, 5 bad metadata or profile, 7 database not found,
+''' 8 no session and 9 nothing to import. errorvalue uses 200 ok, 201 check-in error, 202 workspace not found, 204 no
 ''' subfolders, 205 folder not found, 208 backup source missing and 210 metadata file not opened.
 ''' Methods reset these on entry, so the call order used by RunAutoImport matters.
 ''' </summary>
@@ -31,6 +31,7 @@ Public Class MainClass
             ' A failed check throws into the Catch at the end, so no login or scan takes place.
             If Not ValidateConfiguration() Then
                 WriteReport("Checking import routine configuration setup, please wait... failed", 0)
+                internalStatus = 2
                 Throw New Exception("Cannot validate configuration entry, please contact your vendor")
             Else
                 WriteReport("Checking import routine configuration setup, please wait... passed", 0) 'mark the start of the process
@@ -58,7 +59,7 @@ Public Class MainClass
                     WriteReport("Login to worksite, please wait... failed, re-try: " & vLoginAttempts, 0)
                 End If
 
-            Loop While vLoginAttempts > 3
+            Loop While internalStatus = 4 And vLoginAttempts <= 3
 
             If internalStatus = 0 Then
                 WriteReport("Login to worksite, please wait... sucess", 0)
@@ -177,9 +178,10 @@ Public Class MainClass
             End If
 
         Catch ex As Exception
-            ' An exception shows a message box and returns False with internalStatus still 0. Only
-            ' a completed login that is not connected sets 4.
-            MsgBox("LoginToInterwoven, error: " & ex.Message)
+            ' An exception counts as a failed login (4). The message box is shown only to a manual
+            ' import, so the automatic import is never held up by it.
+            internalStatus = 4
+            If Not bUsePBFiles Then MsgBox("LoginToInterwoven, error: " & ex.Message)
             WriteReport("LoginToInterwoven, error: " & ex.Message, -1)
 
             Return False
@@ -425,9 +427,10 @@ Public Class MainClass
                 If oWorkspaces.Empty = True Then
                     ' If DocCheckinAll is "cchnovalue", there is no fallback and the file fails
                     ' with errorvalue 202. Any other value jumps ahead with startWSFLag still 0,
-                    ' which skips the folder search.
+                    ' which skips the folder search, and with no folder to link the document to.
                     If Not oFileProfile.DocCheckinAll = "cchnovalue" Then
                         WriteReport("The Workspace defined does not exist - Proceed to 'File into All Workspace' instead", 0)
+                        bFolderNotInUse = True
                         GoTo StartSubFolder
                     Else
                         'clear down and get out completely
@@ -970,7 +973,7 @@ StartAllFolder:
 
             WriteReport("Set attribute custom29: " & oFileProfile.DocCustom29, 0)
             If Not oFileProfile.DocCustom29 = "cchnovalue" Then
-                oAttribs = oDatabase.SearchCustomAttributes(oFileProfile.DocCustom29, imProfileAttributeID.imProfileCustom12, imSearchAttributeType.imSearchID, imSearchEnabledDisabled.imSearchEnabledOnly, True)
+                oAttribs = oDatabase.SearchCustomAttributes(oFileProfile.DocCustom29, imProfileAttributeID.imProfileCustom29, imSearchAttributeType.imSearchID, imSearchEnabledDisabled.imSearchEnabledOnly, True)
                 'used where mandotory
                 If oAttribs.Count > 0 Then
                     oDocument.SetAttributeByID(imProfileAttributeID.imProfileCustom29, oFileProfile.DocCustom29)
@@ -983,7 +986,7 @@ StartAllFolder:
 
             WriteReport("Set attribute custom30: " & oFileProfile.DocCustom30, 0)
             If Not oFileProfile.DocCustom30 = "cchnovalue" Then
-                oAttribs = oDatabase.SearchCustomAttributes(oFileProfile.DocCustom30, imProfileAttributeID.imProfileCustom12, imSearchAttributeType.imSearchID, imSearchEnabledDisabled.imSearchEnabledOnly, True)
+                oAttribs = oDatabase.SearchCustomAttributes(oFileProfile.DocCustom30, imProfileAttributeID.imProfileCustom30, imSearchAttributeType.imSearchID, imSearchEnabledDisabled.imSearchEnabledOnly, True)
                 'used where mandotory
                 If oAttribs.Count > 0 Then
                     oDocument.SetAttributeByID(imProfileAttributeID.imProfileCustom30, oFileProfile.DocCustom30)
@@ -1023,10 +1026,10 @@ StartAllFolder:
                 End If
 
             Catch ex As Exception
-                ' An exception from the check-in call is only logged. Control falls through to the
-                ' linking step with errorvalue unchanged.
+                ' An exception from the check-in call fails the file as a general check-in error.
                 WriteReport("Checkin Document " & oFileProfile.DocFilename & " ... ERROR, " & ex.Message, -1)
-
+                errorvalue = 201
+                Return -1
             End Try
 FileDocToFolder:
 
@@ -1094,8 +1097,7 @@ FileDocToFolder:
 
         End Try
 
-        ' Early exits return -1, and reaching the end returns 0 whatever happened during check-in.
-        ' ProcessFilesToInterwoven ignores this value and reads internalStatus.
+        ' Early exits return -1, and reaching the end returns 0 once the document is checked in.
         Return 0
     End Function
 
@@ -1326,6 +1328,7 @@ FileDocToFolder:
                 If oWorkspaces.Empty = True Then
                     If Not oFileProfile.DocCheckinAll = "cchnovalue" Then
                         WriteReport("The Workspace defined does not exist - Proceed to 'File into All Workspace' instead", 0)
+                        bFolderNotInUse = True
                         GoTo StartSubFolder
                     Else
                         'clear down and get out completely
@@ -1874,7 +1877,7 @@ StartAllFolder:
 
             WriteReport("Set attribute custom29: " & oFileProfile.DocCustom29, 0)
             If Not oFileProfile.DocCustom29 = "cchnovalue" Then
-                oAttribs = oDatabase.SearchCustomAttributes(oFileProfile.DocCustom29, imProfileAttributeID.imProfileCustom12, imSearchAttributeType.imSearchID, imSearchEnabledDisabled.imSearchEnabledOnly, True)
+                oAttribs = oDatabase.SearchCustomAttributes(oFileProfile.DocCustom29, imProfileAttributeID.imProfileCustom29, imSearchAttributeType.imSearchID, imSearchEnabledDisabled.imSearchEnabledOnly, True)
                 'used where mandotory
                 If oAttribs.Count > 0 Then
                     oDocument.SetAttributeByID(imProfileAttributeID.imProfileCustom29, oFileProfile.DocCustom29)
@@ -1887,7 +1890,7 @@ StartAllFolder:
 
             WriteReport("Set attribute custom30: " & oFileProfile.DocCustom30, 0)
             If Not oFileProfile.DocCustom30 = "cchnovalue" Then
-                oAttribs = oDatabase.SearchCustomAttributes(oFileProfile.DocCustom30, imProfileAttributeID.imProfileCustom12, imSearchAttributeType.imSearchID, imSearchEnabledDisabled.imSearchEnabledOnly, True)
+                oAttribs = oDatabase.SearchCustomAttributes(oFileProfile.DocCustom30, imProfileAttributeID.imProfileCustom30, imSearchAttributeType.imSearchID, imSearchEnabledDisabled.imSearchEnabledOnly, True)
                 'used where mandotory
                 If oAttribs.Count > 0 Then
                     oDocument.SetAttributeByID(imProfileAttributeID.imProfileCustom30, oFileProfile.DocCustom30)
@@ -2113,7 +2116,7 @@ FileDocToFolder:
             WriteReport("Processing " & filearraycount & " " & UCase(Replace(gextensiontype, ".", "")) & " file ...", 0)
 
             'here we will run through each PBdat files 
-            Do While gfilenum <= filearraycount
+            Do While gfilenum < filearraycount
 
                 ' errorvalue is reset for each file. Only 200 lets a file go on to import and
                 ' backup.
@@ -2214,7 +2217,8 @@ FileDocToFolder:
             Loop
 
         Catch ex As Exception
-
+            WriteReport("ProcessMETADATAFiles - error: " & ex.Message, -1)
+            If objReader IsNot Nothing Then objReader.Close()
         End Try
 
 
@@ -2321,8 +2325,9 @@ FileDocToFolder:
 
             'PB-17
             If internalStatus = 0 Then
-                ' Check-in runs only when the profile was built without error.
-                CheckInFileNoResult()
+                ' Check-in runs only when the profile was built without error. An early exit that
+                ' leaves errorvalue at 200 is marked 201, so the files are not moved to backup.
+                If CheckInFileNoResult() = -1 And errorvalue = 200 Then errorvalue = 201
             End If
 
 

@@ -301,6 +301,7 @@ Module SharedModule
         Dim sFilename As String
         Dim headerline As String = ""
         Try
+            CreateLogFile()
             If sFullLogFileName = "" Then
                 sFilename = Now.ToString("dd_MMM_yyyy_hh_mm_ss") & "_" & sWindowLogonName & "_" & sDefaultLogFileName
             Else
@@ -366,6 +367,7 @@ Module SharedModule
             gdefaultname = INIRead(sInifile, "ACP", "defaultname", "")
 
             EventLog.WriteEntry((Assembly.GetExecutingAssembly().GetName().Name), "Interwoven Optimising configuration... finished", EventLogEntryType.Information)
+            Return True
 
         Catch ex As Exception
             ' and any error listed above that is unhandled will be handled here.
