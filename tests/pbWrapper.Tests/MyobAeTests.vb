@@ -49,10 +49,11 @@ Public Class MyobAeTests
         Dim sLogs As String = Directory.CreateDirectory(Path.Combine(A.Root, "new-logs")).FullName
         oCom.SetPBFilesBackupFolder(sBackup)
         oCom.SetLogFolder(sLogs)
+        A.WritePb("Minutes.txt")
         oCom.OpenSesame("demo", "demo", MyobAeStandIns.Product)
 
-        Assert.True(Directory.Exists(sBackup))
-        Assert.Contains("Nothing to process here", File.ReadAllText(Directory.GetFiles(sLogs).Single()))
+        Assert.Equal(2, Directory.GetFiles(sBackup, "*Minutes.txt*", SearchOption.AllDirectories).Length)
+        Assert.Contains("Imported: 1", File.ReadAllText(Directory.GetFiles(sLogs).Single()))
     End Sub
 
     ' Imports sName, then puts the same file into a client / filing cabinet / extra value folder tree.
@@ -116,6 +117,7 @@ Public Class MyobAeTests
         A.Exec("INSERT INTO Employee (UserID, Password) VALUES ('clerk', 'clerk')")
         A.Exec("INSERT INTO EmployeeGroups (EmployeeID, GroupID) SELECT EmployeeId, 2 FROM Employee WHERE UserID='clerk'")
         Dim oCom = A.NewComClass()
+        oCom.OpenSesame("demo", "demo", MyobAeStandIns.Product)
         Dim sDoc As String = A.WritePb("Memo.txt")
 
         Dim oError = Assert.Throws(Of Exception)(Function() oCom.OpenSesame("clerk", "clerk", MyobAeStandIns.Product))
@@ -123,11 +125,13 @@ Public Class MyobAeTests
         Assert.True(File.Exists(sDoc & ".pb"))
     End Sub
 
-    ' The FILESYSTEM mode is refused; a file store that is not there fails the batch: either way the
-    ' document row and the file count are rolled back and the files stay.
+    ' The FILESYSTEM mode is refused; a file store server's store that is not there fails the batch, a
+    ' local one fails the file: either way the document row and the file count are rolled back and the
+    ' files stay.
     <Theory>
     <InlineData("FILESYSTEM", "")>
     <InlineData("FSSERVER", "missing")>
+    <InlineData("LOCALFILESTORE", "missing")>
     Public Sub OpenSesame_RollsBackWhenTheFileStoreFails(sMode As String, sStore As String)
         Dim sCount As String = CStr(A.Scalar("SELECT KeyValue FROM DM_Configuration WHERE KeyName='DM_CURRENT_FILES_COUNT'"))
         A.Exec("UPDATE Configuration SET KeyValue=@p0 WHERE KeyName='DMFileStoreType'", sMode)
@@ -135,7 +139,12 @@ Public Class MyobAeTests
         Try
             Dim oCom = A.NewComClass()
             Dim sDoc As String = A.WritePb("Refused.txt")
-            Assert.Throws(Of Exception)(Function() oCom.OpenSesame("demo", "demo", MyobAeStandIns.Product))
+            If sMode = "LOCALFILESTORE" Then
+                Assert.Equal(0, oCom.OpenSesame("demo", "demo", MyobAeStandIns.Product))
+                Assert.Contains("Imported: 0" & vbTab & "Failed: 1", A.LastLog())
+            Else
+                Assert.Throws(Of Exception)(Function() oCom.OpenSesame("demo", "demo", MyobAeStandIns.Product))
+            End If
 
             Assert.Equal(0, Documents("Refused"))
             Assert.Equal(sCount, A.Scalar("SELECT KeyValue FROM DM_Configuration WHERE KeyName='DM_CURRENT_FILES_COUNT'"))
@@ -152,7 +161,7 @@ Public Class MyobAeTests
     Public Sub OpenSesame_IgnoreListDeletesOrBacksUpTheFilesItNames(bBackup As Boolean)
         Dim sIgnored As String = Directory.CreateDirectory(Path.Combine(A.Root, "ignored-" & bBackup.ToString)).FullName
         Dim sSettings As String = Path.Combine(Path.GetDirectoryName(GetType(ComClass).Assembly.Location), "importsettings.xml")
-        File.WriteAllText(sSettings, "<ImportSettings><IgnoreList><backupfile>" & bBackup.ToString & "</backupfile><backupfilepath>" &
+        File.WriteAllText(sSettings, "<ImportSettings><IgnoreList><!-- scratch files --><backupfile>" & bBackup.ToString & "</backupfile><backupfilepath>" &
                           sIgnored & "</backupfilepath><extensions>.tmp;.bak</extensions></IgnoreList></ImportSettings>")
         Try
             Dim oCom = A.NewComClass()
@@ -164,6 +173,42 @@ Public Class MyobAeTests
             Assert.Equal(If(bBackup, 2, 0), Directory.GetFiles(sIgnored, "* Scratch.tmp*").Length)
         Finally
             File.Delete(sSettings)
+        End Try
+    End Sub
+
+    ' A host process that starts on a machine where only the 32-bit VPM key names the deploy folder.
+    <Fact>
+    Public Sub OpenSesame_FindsTheDeployFolderUnderThe32BitVpmKey()
+        Dim oModule As Type = GetType(ComClass).Assembly.GetType("pbWrapper.BPSWRAPPER.ComSharedModule")
+        Dim iFlags = Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Static
+        For Each sField As String In {"_sMyobAECentralPath", "_sMyobAECentralConfigx64", "_sMyobAECentralConfigx86"}
+            oModule.GetField(sField, iFlags).SetValue(Nothing, If(sField = "_sMyobAECentralPath", "", Nothing))
+        Next
+        Dim oMachine = Microsoft.Win32.Registry.LocalMachine
+        Dim oDeploy As Object = oMachine.OpenSubKey("SOFTWARE\MYOB\Central").GetValue("DeployFolder")
+        oMachine.DeleteSubKeyTree("SOFTWARE\MYOB\Central")
+        oMachine.CreateSubKey("SOFTWARE\Wow6432Node\MYOB\VPM").SetValue("DeployFolder", oDeploy)
+        Try
+            Dim oCom = A.NewComClass()
+            A.WritePb("Agenda.txt")
+            oCom.OpenSesame("demo", "demo", MyobAeStandIns.Product)
+            Assert.Equal(1, Documents("Agenda"))
+        Finally
+            oMachine.DeleteSubKeyTree("SOFTWARE\Wow6432Node\MYOB\VPM")
+            oMachine.CreateSubKey("SOFTWARE\MYOB\Central").SetValue("DeployFolder", oDeploy)
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub OpenSesame_ReportsAMalformedConnectionString()
+        A.NewComClass().OpenSesame("demo", "demo", MyobAeStandIns.Product)
+        Dim aStat As String() = File.ReadAllLines(_sWrapStat)
+        File.WriteAllLines(_sWrapStat, aStat.Select(Function(s) If(s.StartsWith("CurrentConnections="), "CurrentConnections=garbage", s)))
+        Try
+            Dim oError = Assert.Throws(Of Exception)(Function() A.NewComClass().OpenSesame("demo", "demo", MyobAeStandIns.Product))
+            Assert.Contains("initialization string", oError.Message)
+        Finally
+            File.WriteAllLines(_sWrapStat, aStat)
         End Try
     End Sub
 

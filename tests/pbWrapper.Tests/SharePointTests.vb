@@ -40,7 +40,11 @@ Public Class SharePointTests
     <Fact>
     Public Sub InitializedSPLogin_signs_in_and_a_wrong_password_is_SP401()
         SignedIn()
-        Assert.Equal("SP401", CType(New ComClass(), ComInterface).InitializedSPLogin(SharePointStandIns.Site, SharePointStandIns.User, "wrong"))
+        Dim oRefused As ComInterface = New ComClass()
+        Assert.Equal("SP401", oRefused.InitializedSPLogin(SharePointStandIns.Site, SharePointStandIns.User, "wrong"))
+        PbFile(Document("f.pdf"), "Client5")
+        Assert.Equal("SP401", oRefused.CloudMeWithALot(_sWork))
+        Assert.True(File.Exists(Path.Combine(_sWork, "f.pdf.pb")))
     End Sub
 
     <Fact>
@@ -49,6 +53,29 @@ Public Class SharePointTests
         Dim sUploaded As String = Path.Combine(_oSites.Library, "Client1/Tax/2026/a.pdf")
         Assert.Equal("content of a.pdf", File.ReadAllText(sUploaded))
         Assert.Equal({"CheckOutType=2", "_ModerationStatus=0"}, Fields(sUploaded))
+    End Sub
+
+    ' A file over 3 MB goes up as a stream, into the library's root or into a folder.
+    <Theory>
+    <InlineData(True)>
+    <InlineData(False)>
+    Public Sub CloudMeWithChesee_streams_a_large_file(bToRoot As Boolean)
+        Dim sBig As String = Path.Combine(_sWork, "big" & bToRoot.ToString & ".pdf")
+        File.WriteAllBytes(sBig, New Byte(3200000) {})
+        Directory.CreateDirectory(Path.Combine(_oSites.Library, "Big"))
+        Assert.Equal("SP200", SignedIn().CloudMeWithChesee(sBig, "/Big", bToRoot, False))
+        Assert.Equal(3200001, New FileInfo(Path.Combine(_oSites.Library, If(bToRoot, "", "Big"), Path.GetFileName(sBig))).Length)
+    End Sub
+
+    ' The name is taken and every other name fails too (here: too long for the site's store).
+    <Fact>
+    Public Sub CloudMeWithChesee_stops_when_a_second_copy_cannot_be_added()
+        Dim sName As String = New String("n"c, 251) & ".pdf"
+        File.WriteAllText(Path.Combine(_oSites.Library, sName), "taken")
+        Dim oCom As ComInterface = SignedIn()
+        Dim oUpload = Task.Run(Function() oCom.CloudMeWithChesee(Document(sName), "/", True, False))
+        Assert.True(oUpload.Wait(TimeSpan.FromSeconds(60)))
+        Assert.NotEqual("SP200", oUpload.Result)
     End Sub
 
     <Fact>

@@ -139,7 +139,7 @@ Partial Public Class ComClass
                     If TestConnection("") Then
                         WriteLogFiles("Connection to MYOBAE database established", ERRORTYPE.LOG, LOGFILETYPES.IMPORTER)
                         'when caller provides username it mean start fresh otherwise move on
-                        If inUser <> "" And _DM_AUTHORID = 0 Then
+                        If inUser <> "" Then
                             'get author id
                             _DM_AUTHORID = GetEmpId(inUser, inPwd)
                         End If
@@ -269,7 +269,7 @@ Partial Public Class ComClass
     ''' </summary>
     ''' <remarks></remarks>
     Private Sub Abracadabra(ByVal inImportDocumentStatus As DOCUMENTSTATUS, Optional ByVal inSource As IMPORTSOURCE = IMPORTSOURCE.INBOUND)
-        Dim sFinancialYear As String = DatePart(DateInterval.Year, Now()) & "\" & Now.ToString("yyyymmddhhmmss")
+        Dim sFinancialYear As String = DatePart(DateInterval.Year, Now()) & "\" & Now.ToString("yyyyMMddHHmmss")
         Dim bValue As Boolean = False
         Dim iMaxReached As Boolean = False
         Dim iLatestDocId As Integer = 0
@@ -315,6 +315,8 @@ Partial Public Class ComClass
                             WriteLogFiles("Optimising document count... reseting max count", ERRORTYPE.LOG, LOGFILETYPES.IMPORTER)
                             bValue = SetDMConfigurationValue(fsID, "DM_LATEST_FS_FOLDER", _DM_LATEST_FS_FOLDER, "Save the name of the latest folder on the FS", 1)
                             WriteLogFiles("Optimising document count... reseting max count: " & bValue.ToString, ERRORTYPE.LOG, LOGFILETYPES.IMPORTER)
+                            _DM_CURRENT_FILES_COUNT = 0
+                            iMaxReached = False
                         End If
                         WriteLogFiles("Optimising document count... add document count", ERRORTYPE.LOG, LOGFILETYPES.IMPORTER)
                         'if previous value is not reached, increase counter
@@ -379,6 +381,11 @@ Partial Public Class ComClass
                             bValue = CloseAndCommitConnectionForImport()
                             _ELLERANumberOfSuccessFiled += 1
                             WriteLogFiles("Finshing import process... finished", ERRORTYPE.LOG, LOGFILETYPES.IMPORTER)
+                        Else
+                            ' the file did not reach the file store: undo its rows and count it as failed
+                            _BPSSQLTRANSACTIONERROR = BPSERR.ERRTRANSACTION
+                            CloseAndCommitConnectionForImport()
+                            _ELLERANumberOfFailedFiled += 1
                         End If
                     End If
                 Else
@@ -739,6 +746,7 @@ Partial Public Class ComClass
                 PBFILESBACKUPSFOLDER = CheckDirectory(inPath)
             Else
                 System.IO.Directory.CreateDirectory(inPath)
+                PBFILESBACKUPSFOLDER = CheckDirectory(inPath)
             End If
         Catch ex As Exception
             _BPSERR = BPSERR.ERRGENERAL
@@ -1292,6 +1300,7 @@ Partial Public Class ComClass
                                                     End If
                                                     ClientContxt.ExecuteQuery()
                                                     WriteLogFiles("Uploading file to: ... " & mi.RootFolder.ServerRelativeUrl & "/" & Replace(inDocumentPath, "\", "/") & "/" & oFileInfo.Name & " ... done", ERRORTYPE.LOG, LOGFILETYPES.IMPORTER)
+                                                    CloudMeWithChesee = "SP200"
                                                     bMore = False
                                                     bStreamWorking = False
                                                     Exit Try
@@ -1349,8 +1358,13 @@ Partial Public Class ComClass
                                             CloudMeWithChesee = "SP200"
                                         Catch ex2 As Exception
                                             WriteLogFiles("Uploading file " & fCreationInfo.Url & " using level 2... failed", ERRORTYPE.ERRORS, LOGFILETYPES.IMPORTER)
-                                            bSPClassFullException = True
+                                            ' only a name that is taken as well is worth another try
+                                            bSPClassFullException = TypeOf ex2 Is ServerException AndAlso CType(ex2, ServerException).ServerErrorCode = -2130575257
                                             iSPClassFullExceptionCounter += 1
+                                            If Not bSPClassFullException Then
+                                                CloudMeWithChesee = ex2.Message
+                                                bMore = False
+                                            End If
                                         End Try
 
                                     End While
@@ -1429,6 +1443,7 @@ Partial Public Class ComClass
                                                         End If
                                                         ClientContxt.ExecuteQuery()
                                                         WriteLogFiles("Uploading file to: ... " & mi.RootFolder.ServerRelativeUrl & "/" & oFolderToAt.Name & "/" & oFileInfo.Name & " ... done", ERRORTYPE.LOG, LOGFILETYPES.IMPORTER)
+                                                        CloudMeWithChesee = "SP200"
                                                         bMore = False
                                                         bStreamWorking = False
                                                         Exit Try
@@ -1486,8 +1501,13 @@ Partial Public Class ComClass
                                                 CloudMeWithChesee = "SP200"
                                             Catch ex2 As Exception
                                                 WriteLogFiles("Uploading file " & fCreationInfo.Url & " to " & oFolderToAt.Name & " using level 2... failed", ERRORTYPE.ERRORS, LOGFILETYPES.IMPORTER)
-                                                bSPClassFullException = True
+                                                ' only a name that is taken as well is worth another try
+                                                bSPClassFullException = TypeOf ex2 Is ServerException AndAlso CType(ex2, ServerException).ServerErrorCode = -2130575257
                                                 iSPClassFullExceptionCounter += 1
+                                                If Not bSPClassFullException Then
+                                                    CloudMeWithChesee = ex2.Message
+                                                    bMore = False
+                                                End If
                                             End Try
 
                                         End While
@@ -1534,7 +1554,7 @@ Partial Public Class ComClass
                                                 ClientContxt.ExecuteQuery()
                                             Catch ex As Exception
                                                 Try
-                                                    oFolderToAt = ClientContxt.Web.GetFolderByServerRelativeUrl(System.IO.Path.Combine(sSPSiteId, mi.RootFolder.Name, sFolderName))
+                                                    oFolderToAt = ClientContxt.Web.GetFolderByServerRelativeUrl(System.IO.Path.Combine(sSPSiteId, mi.RootFolder.Name, sPathName))
                                                     Console.WriteLine(System.IO.Path.Combine(sSPSiteId, mi.RootFolder.Name, sPathName).ToString)
                                                     ClientContxt.Load(oFolderToAt)
                                                     ClientContxt.ExecuteQuery()
@@ -1629,8 +1649,13 @@ Partial Public Class ComClass
                                                             CloudMeWithChesee = "SP200"
                                                         Catch ex2 As Exception
                                                             WriteLogFiles("Uploading file " & fCreationInfo.Url & " to " & oFolderToAt.Name & " using level 2... failed", ERRORTYPE.ERRORS, LOGFILETYPES.IMPORTER)
-                                                            bSPClassFullException = True
+                                                            ' only a name that is taken as well is worth another try
+                                                            bSPClassFullException = TypeOf ex2 Is ServerException AndAlso CType(ex2, ServerException).ServerErrorCode = -2130575257
                                                             iSPClassFullExceptionCounter += 1
+                                                            If Not bSPClassFullException Then
+                                                                CloudMeWithChesee = ex2.Message
+                                                                bFileCreated = True
+                                                            End If
                                                         End Try
 
                                                     End While
@@ -1795,7 +1820,7 @@ Partial Public Class ComClass
                         _iCurrentFileImportFailCount += _ELLERANumberOfFailedFiled
                         _ELLERA_FILE_IMPORTED = _ELLERANumberOfSuccessFiled
                         _ELLERA_FILE_NOTIMPORTED = _ELLERANumberOfFailedFiled
-                        If _iCurrentFileImportFailCount <> 0 Then
+                        If _ELLERANumberOfFailedFiled <> 0 Then
                             sResult = "SP600"
                             _BPSERR = BPSERR.ERRIMPORTDOCUMENTGENERAL
                         Else
@@ -1813,6 +1838,7 @@ Partial Public Class ComClass
                     Throw New Exception("The user login defined does not have permission to perform this task" & vbCrLf & "Please contact your Sharepoint administrator to enable user to perform this task (Import Document)")
                 End If
             Else
+                CloudMeWithALot = "SP401"
                 Exit Function
             End If
 

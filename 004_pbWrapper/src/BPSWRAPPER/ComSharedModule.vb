@@ -678,7 +678,7 @@ Module ComSharedModule
             _BPSERRSTRING = ex.Message
             Throw ex
         Finally
-            oConnection.Close()
+            If oConnection IsNot Nothing Then oConnection.Close()
             If _BPSERR <> BPSERR.ERROK Then
                 _MyobAEConnectionString = ""
                 WriteErrorLog("Exception thrown at: TestConnection" & vbCrLf &
@@ -1804,7 +1804,7 @@ Module ComSharedModule
                 _sMyobAECentralConfigx86 = sDeployFolder
 
             ElseIf RegistryModule.CheckRegistry(HKEY.HKLM, MYOBAE_HKLM_WOW_VPM_KEY, MYOBAE_DEPLOYFOLDER_KEY) Then
-                sDeployFolder = RegistryModule.ReadRegistry(HKEY.HKLM, MYOBAE_HKLM_VPM_KEY, MYOBAE_DEPLOYFOLDER_KEY)
+                sDeployFolder = RegistryModule.ReadRegistry(HKEY.HKLM, MYOBAE_HKLM_WOW_VPM_KEY, MYOBAE_DEPLOYFOLDER_KEY)
                 _sMyobAECentralConfigx86 = sDeployFolder
 
             End If
@@ -2386,9 +2386,8 @@ Module ComSharedModule
                                         End If
 
                                     Case Else
-                                        ' An element with any other name stops the scan, and later
-                                        ' children are not read.
-                                        Return String.Empty
+                                        ' An element with any other name, or a comment, is skipped.
+                                        Continue For
                                 End Select
 
                             Next
