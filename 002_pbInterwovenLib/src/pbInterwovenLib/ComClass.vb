@@ -127,7 +127,7 @@ Public Class ComClass
                 oMainClass = New MainClass
             End If
             oMainClass.RunAutoImport()
-            If internalstatus <> 0 Then
+            If internalStatus <> 0 Then
                 Return False
             End If
             DisplayLog()

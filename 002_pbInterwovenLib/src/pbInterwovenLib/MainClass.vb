@@ -644,11 +644,11 @@ StartAllFolder:
             'Set the attributes of the document - into which to checkin your Word document
             'check that this filed is in fact used
             WriteReport("Set attribute docname: " & oFileProfile.DocName, 0)
-            ' A blank name falls back to gDEFAULTNAME, so every document gets a description.
+            ' A blank name falls back to gdefaultname, so every document gets a description.
             If Not oFileProfile.DocName = "cchnovalue" Then
                 oDocument.SetAttributeByID(imProfileAttributeID.imProfileDescription, oFileProfile.DocName)
             Else
-                oDocument.SetAttributeByID(imProfileAttributeID.imProfileDescription, gDEFAULTNAME)
+                oDocument.SetAttributeByID(imProfileAttributeID.imProfileDescription, gdefaultname)
                 WriteReport("Set attribute docname: " & oFileProfile.DocName, 0)
             End If
 
@@ -1509,7 +1509,7 @@ StartAllFolder:
                 If Not oFileProfile.DocName = "cchnovalue" Then
                     oDocument.SetAttributeByID(imProfileAttributeID.imProfileDescription, oFileProfile.DocName)
                 Else
-                    oDocument.SetAttributeByID(imProfileAttributeID.imProfileDescription, gDEFAULTNAME)
+                    oDocument.SetAttributeByID(imProfileAttributeID.imProfileDescription, gdefaultname)
                     WriteReport("Set attribute docname: " & oFileProfile.DocName, 0)
                 End If
 
@@ -2045,30 +2045,30 @@ FileDocToFolder:
 
             'PB-13 - the bug was the VB6 function DIR performed the logic under varios fa(x) parameters.
 
-            Dim vFileName As FileInfo
+            Dim vFileInfo As FileInfo
 
             ' GetFiles returns full paths from the top folder only, so subfolders are not scanned.
             For Each vFile As String In System.IO.Directory.GetFiles(origDir)
 
                 GetMetadataFilesCount = vFile
 
-                vFileName = New FileInfo(GetMetadataFilesCount)
+                vFileInfo = New FileInfo(GetMetadataFilesCount)
 
 
                 '20080205 fix of rego dat sent in uppercase
                 'PB-13 - the case for UCase(gextensiontype) has to be the first one above
-                If UCase(vFileName.Extension) = UCase(gextensiontype) Then
+                If UCase(vFileInfo.Extension) = UCase(gextensiontype) Then
 
                     ' UCase on both sides makes the match case-insensitive. FileInfo.Extension
                     ' includes the leading dot and only the last extension, so gextensiontype must
                     ' include its dot, and ".ext" matches "a.pdf.ext".
-                    WriteReport("PB file to process: " & vFileName.Name, 0)
-                    WriteReport("Extension of the file: " & UCase(vFileName.Extension), 0)
-                    WriteReport("Add " & vFileName.Name & " to the list", 0)
+                    WriteReport("PB file to process: " & vFileInfo.Name, 0)
+                    WriteReport("Extension of the file: " & UCase(vFileInfo.Extension), 0)
+                    WriteReport("Add " & vFileInfo.Name & " to the list", 0)
 
                     ' Only the bare name is stored. ProcessMETADATAFiles adds the watch folder
                     ' path back.
-                    filelist.Add(vFileName.Name)
+                    filelist.Add(vFileInfo.Name)
                     filearraycount += 1
 
                 End If
@@ -2102,7 +2102,7 @@ FileDocToFolder:
         ' Reads each listed metadata file into metadataarray, imports it, then moves it and its
         ' document to backup. Failures are handled per file, so one bad file does not stop the
         ' others.
-        Dim gfilenum As Integer
+        Dim vFileIndex As Integer
         Dim objReader As StreamReader = Nothing
         Dim arrayindex As Integer
 
@@ -2111,20 +2111,20 @@ FileDocToFolder:
             'mark results as being optimistic
             internalStatus = 0
 
-            gfilenum = 0
+            vFileIndex = 0
 
             WriteReport("Processing " & filearraycount & " " & UCase(Replace(gextensiontype, ".", "")) & " file ...", 0)
 
             'here we will run through each PBdat files 
-            Do While gfilenum < filearraycount
+            Do While vFileIndex < filearraycount
 
                 ' errorvalue is reset for each file. Only 200 lets a file go on to import and
                 ' backup.
                 errorvalue = 200
 
-                WriteReport("Processing PB file number " & gfilenum & " of " & filearraycount, 0)
+                WriteReport("Processing PB file number " & vFileIndex & " of " & filearraycount, 0)
 
-                workingfile = filelist(gfilenum)
+                workingfile = filelist(vFileIndex)
 
                 WriteReport("Processing PB file: " & workingfile, 0)
 
@@ -2212,7 +2212,7 @@ FileDocToFolder:
                 End If
 
                 'get the next file in the list
-                gfilenum += 1
+                vFileIndex += 1
 
             Loop
 
@@ -2346,7 +2346,7 @@ FileDocToFolder:
     End Function
 
     ''' <summary>
-    ''' Moves the metadata file to gupdatevalue and its document file to gtext11, each renamed with
+    ''' Moves the metadata file to gupdatevalue and its document file to gpbbackup, each renamed with
     ''' a time stamp prefix. The document file name is the metadata name with gextensiontype
     ''' removed, so "a.pdf.ext" pairs with "a.pdf".
     ''' </summary>
@@ -2359,7 +2359,7 @@ FileDocToFolder:
         Dim vTimestamp As String = Format(Now, "yyyyMMddHHmmss")
         ' vTimestamp is taken once per call, so both moved files share the same 14-digit
         ' yyyyMMddHHmmss prefix, precise to the second.
-        Dim tmpmsg As String = ""
+        Dim vDocumentFile As String = ""
 
         Try
 
@@ -2401,25 +2401,25 @@ FileDocToFolder:
 
             ' Replace removes every occurrence of the extension text in the name, not only a
             ' trailing one.
-            tmpmsg = Replace(inFileToBackup, gextensiontype, "")
+            vDocumentFile = Replace(inFileToBackup, gextensiontype, "")
 
             ' The document file is checked only after the metadata file has been moved. If the
             ' document file is missing, the call returns False with the metadata already in
             ' backup.
-            If Not IO.File.Exists(CheckDirectory(gregdir) & tmpmsg) Then
-                WriteReport("Validating " & tmpmsg & "... failed", -1)
+            If Not IO.File.Exists(CheckDirectory(gregdir) & vDocumentFile) Then
+                WriteReport("Validating " & vDocumentFile & "... failed", -1)
                 errorvalue = 208
                 Return False
             End If
 
             ' If a backup with this stamp and name already exists, the file is neither copied nor
             ' deleted and stays in the watch folder.
-            If Not IO.File.Exists(CheckDirectory(gtext11) & vTimestamp & "." & tmpmsg) Then
+            If Not IO.File.Exists(CheckDirectory(gpbbackup) & vTimestamp & "." & vDocumentFile) Then
 
                 ' copy the file to the backup location ..
                 Try
                     'PB-23
-                    IO.File.Copy(CheckDirectory(gregdir) & tmpmsg, CheckDirectory(gtext11) & vTimestamp & "." & tmpmsg, True)
+                    IO.File.Copy(CheckDirectory(gregdir) & vDocumentFile, CheckDirectory(gpbbackup) & vTimestamp & "." & vDocumentFile, True)
                 Catch ex As Exception
                     'PB-24
                     Return False
@@ -2427,14 +2427,14 @@ FileDocToFolder:
 
                 'erase the file from the backup location so that they do not have to mnaual remove the file.
                 Try
-                    IO.File.Delete(CheckDirectory(gregdir) & tmpmsg)
+                    IO.File.Delete(CheckDirectory(gregdir) & vDocumentFile)
                 Catch ex As Exception
                     'PB-24
                     Return False
                 End Try
 
                 'PB-23
-                WriteReport("Backed up file " & CheckDirectory(gregdir) & tmpmsg & " to " & CheckDirectory(gtext11) & vTimestamp & "." & tmpmsg, 0)
+                WriteReport("Backed up file " & CheckDirectory(gregdir) & vDocumentFile & " to " & CheckDirectory(gpbbackup) & vTimestamp & "." & vDocumentFile, 0)
 
             End If
 

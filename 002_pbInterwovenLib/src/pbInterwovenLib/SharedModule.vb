@@ -35,7 +35,7 @@ Module SharedModule
     Friend gregstatus As String
     Friend gupdatevalue As String
     Friend gregstring As String
-    Friend gtext11 As String
+    Friend gpbbackup As String
 
     Friend errorvalue As Int32
     Friend bUsePBFiles As Boolean = False
@@ -64,7 +64,7 @@ Module SharedModule
 
     Friend status As Int32
     Friend worksitestatus As Int32
-    Friend internalstatus As Int32
+    Friend internalStatus As Int32
     Friend failureatregcheck As Integer
     Friend metadataarray(42) As String
 
@@ -336,7 +336,7 @@ Module SharedModule
         WriteReport("Extension type            - " & Chr(9) & gextensiontype, 0)
         WriteReport("location of backup files  - " & gupdatevalue, 0)
         WriteReport("location of " & gextensiontype & " files - " & gregdir, 0)
-        WriteReport("location of backup pb files - " & gtext11, 0)
+        WriteReport("location of backup pb files - " & gpbbackup, 0)
         WriteReport("******************************************", 0)
 
     End Sub
@@ -356,7 +356,7 @@ Module SharedModule
             gregstatus = INIRead(sInifile, "ACP", "regstatus", "")
             gupdatevalue = INIRead(sInifile, "ACP", "updatevalue", "")
             gregstring = INIRead(sInifile, "ACP", "regstring", "")
-            gtext11 = INIRead(sInifile, "ACP", "pbbackup", "")
+            gpbbackup = INIRead(sInifile, "ACP", "pbbackup", "")
             glogonname = INIRead(sInifile, "ACP", "logonname", "")
             glogonpassword = INIRead(sInifile, "ACP", "logonpassword", "")
             If glogonpassword.Contains("&#") Then
@@ -455,12 +455,12 @@ Module SharedModule
                 Return False
             End If
 
-            ' gtext11 check
-            If gtext11 = "" Then
+            ' gpbbackup check
+            If gpbbackup = "" Then
                 WriteReport("Import routine cannot proceeds with out the IMPORTED FILES BACKUP LOCATION for the application to use ", -1)
                 Return False
             Else
-                If Not Directory.Exists(gtext11) Then
+                If Not Directory.Exists(gpbbackup) Then
                     WriteReport("Import routine cannot proceeds with out the IMPORTED FILES BACKUP LOCATION for the application to use ", -1)
                     Return False
                 End If
