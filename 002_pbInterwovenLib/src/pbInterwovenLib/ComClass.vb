@@ -32,7 +32,7 @@ Public Class ComClass
             sWindowLogonName = WindowsIdentity.GetCurrent.Name.Replace("\", "")
         End Try
         Try
-            sExecutingApp = Assembly.GetCallingAssembly.GetName.Name.ToString
+            sExecutingApp = Assembly.GetCallingAssembly.GetName.Name
         Catch ex As Exception
         End Try
         sFullLogFileName = DateTime.Now.ToString("dd_MMM_yyyy_hh_mm_ss") & "_" & sWindowLogonName & "_" & sDefaultLogFileName

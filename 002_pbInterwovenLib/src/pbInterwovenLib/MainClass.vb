@@ -112,7 +112,7 @@ Public Class MainClass
         Catch ex As Exception
             ' Error lines throughout use -1 as the second WriteReport argument, and progress lines
             ' use 0.
-            WriteReport("RunImportUsingPBFiles - error: " & ex.Message, -1) 'EXC-7.
+            WriteReport("RunImportUsingPBFiles - error: " & ex.Message, -1)
         End Try
 
 
@@ -127,14 +127,11 @@ Public Class MainClass
     ''' </summary>
     Friend Function LoginToInterwoven(ByVal inServer As String, ByVal inUsername As String, ByVal inPass As String, Optional ByVal inDMS As String = "") As Boolean
 
-        Dim vErrorMessage As String = ""
-
         Try
 
             WriteReport("executing ...", 0)
 
             internalStatus = 0
-            vErrorMessage = ""
 
             WriteReport("Create worksite object ...", 0)
             pDMS = New ManDMS
@@ -172,7 +169,6 @@ Public Class MainClass
                 Return True
             Else
                 WriteReport("Login to interwoven was not successful - Import routine can not proceed", 0)
-                vErrorMessage = "Login to interwoven was not successful - Import routine can not proceed"
                 internalStatus = 4
                 Return False
             End If
@@ -227,7 +223,6 @@ Public Class MainClass
         Dim oDocument As IManDocument
         Dim oWorkspace As IManWorkspace
         Dim oUser As IManUser
-        Dim vTheWorkspace As String
 
         Dim oSubFolders As IManFolders
         Dim Y, X As Integer
@@ -252,9 +247,7 @@ Public Class MainClass
 
         WriteReport("Contacting current database: " & vUseDMS, 0)
 
-        vTheWorkspace = oFileProfile.DocWorkspace
-
-        WriteReport("current Workspace: " & vTheWorkspace, 0)
+        WriteReport("current Workspace: " & oFileProfile.DocWorkspace, 0)
 
         oFolder = Nothing
         oSubFolders = Nothing
@@ -1125,7 +1118,6 @@ FileDocToFolder:
         Dim oDocument As IManDocument
         Dim oWorkspace As IManWorkspace
         Dim oUser As IManUser
-        Dim vTheWorkspace As String
 
         Dim oSubFolders As IManFolders = Nothing
         Dim Y, X As Integer
@@ -1173,9 +1165,7 @@ FileDocToFolder:
 
         WriteReport("Contacting current database: " & vUseDMS, 0)
 
-        vTheWorkspace = oFileProfile.DocWorkspace
-
-        WriteReport("current Workspace: " & vTheWorkspace, 0)
+        WriteReport("current Workspace: " & oFileProfile.DocWorkspace, 0)
 
         oDocumentFolder = Nothing
         oSubFolders = Nothing
@@ -2464,7 +2454,6 @@ FileDocToFolder:
 
         'PB-23
         Dim vTimestamp As String = Format(Now, "yyyyMMddHHmmss")
-        Dim tmpmsg As String = ""
         Dim vFileInfo As FileInfo
 
         Try

@@ -219,7 +219,6 @@ Module SharedModule
     Friend Sub WriteReport(ByVal inText As String, Optional ByVal inReportStatus As Integer = enumReportErrorType.Info)
         ' define variable
         Dim aWriteStream As IO.StreamWriter
-        Dim b As Boolean = True
 
         ' is this a fatal error
         Dim isfatalerror As Boolean
@@ -240,7 +239,7 @@ Module SharedModule
                     End If
                 Else
                     'fatal error is set so set prefix to Error
-                    If isfatalerror = b Then
+                    If isfatalerror = True Then
                         'fatal error is set so set prefix to Error
                         If Not IsNothing(aWriteStream) Then
                             aWriteStream.WriteLine("Error - " & Now.ToString("dd MMM yyyy hh mm ss tt") & Chr(9) & ": " & inText)
@@ -299,7 +298,6 @@ Module SharedModule
         Dim aWriteStream As IO.StreamWriter
         Dim sPath As String
         Dim sFilename As String
-        Dim headerline As String = ""
         Try
             CreateLogFile()
             If sFullLogFileName = "" Then
