@@ -37,16 +37,16 @@ Public Class ComClass
         End Try
         sFullLogFileName = DateTime.Now.ToString("dd_MMM_yyyy_hh_mm_ss") & "_" & sWindowLogonName & "_" & sDefaultLogFileName
         Try
-            EventLog.WriteEntry(Assembly.GetExecutingAssembly.GetName.Name, "Interwoven import loading configuration " & CheckDirectory(sConfigurationIniPath) & "import.ini", EventLogEntryType.Information)
+            EventLog.WriteEntry(Assembly.GetExecutingAssembly.GetName.Name, "Interwoven import loading configuration " & CheckDirectory(sConfigurationIniPath) & CONFIGINIFILENAME, EventLogEntryType.Information)
             If Not Directory.Exists(CheckDirectory(sConfigurationIniPath)) Then
                 Directory.CreateDirectory(CheckDirectory(sConfigurationIniPath))
                 AddDirectorySecurity(sConfigurationIniPath, WindowsIdentity.GetCurrent.Name, FileSystemRights.FullControl, AccessControlType.Allow)
             End If
-            If Not File.Exists(CheckDirectory(sConfigurationIniPath) & "import.ini") Then
-                Dim fs As FileStream = File.Open(CheckDirectory(sConfigurationIniPath) & "import.ini", FileMode.Create)
+            If Not File.Exists(CheckDirectory(sConfigurationIniPath) & CONFIGINIFILENAME) Then
+                Dim fs As FileStream = File.Open(CheckDirectory(sConfigurationIniPath) & CONFIGINIFILENAME, FileMode.Create)
                 fs.Close()
 
-                AddFileSecurity(CheckDirectory(sConfigurationIniPath) & "import.ini", _
+                AddFileSecurity(CheckDirectory(sConfigurationIniPath) & CONFIGINIFILENAME, _
                     WindowsIdentity.GetCurrent.Name, FileSystemRights.FullControl, AccessControlType.Allow)
 
                 EventLog.WriteEntry(Assembly.GetExecutingAssembly.GetName.Name, "Interwoven import configuration entry not found; New configuration file created.", EventLogEntryType.Information)

@@ -26,15 +26,15 @@ Public Class MainClass
             '****************************************************************************
 
             internalStatus = 0
-            WriteReport("Checking import routine configuration setup, please wait... ", 0)
+            WriteReport("Checking import routine configuration setup, please wait... ", enumReportErrorType.Info)
 
             ' A failed check throws into the Catch at the end, so no login or scan takes place.
             If Not ValidateConfiguration() Then
-                WriteReport("Checking import routine configuration setup, please wait... failed", 0)
+                WriteReport("Checking import routine configuration setup, please wait... failed", enumReportErrorType.Info)
                 internalStatus = 2
                 Throw New Exception("Cannot validate configuration entry, please contact your vendor")
             Else
-                WriteReport("Checking import routine configuration setup, please wait... passed", 0) 'mark the start of the process
+                WriteReport("Checking import routine configuration setup, please wait... passed", enumReportErrorType.Info) 'mark the start of the process
             End If
 
             'once we have passed all the validation we can now write to the log file confident that the system works.
@@ -44,7 +44,7 @@ Public Class MainClass
             '****************************************************************************
             'Connect to worksite
             '****************************************************************************
-            WriteReport("Login to worksite, please wait...", 0)
+            WriteReport("Login to worksite, please wait...", enumReportErrorType.Info)
 
             'PB-155
             Do
@@ -56,15 +56,15 @@ Public Class MainClass
 
                 ' 4 is the only login failure code in internalStatus, and 0 means connected.
                 If internalStatus = 4 Then
-                    WriteReport("Login to worksite, please wait... failed, re-try: " & vLoginAttempts, 0)
+                    WriteReport("Login to worksite, please wait... failed, re-try: " & vLoginAttempts, enumReportErrorType.Info)
                 End If
 
             Loop While internalStatus = 4 And vLoginAttempts <= 3
 
             If internalStatus = 0 Then
-                WriteReport("Login to worksite, please wait... sucess", 0)
+                WriteReport("Login to worksite, please wait... sucess", enumReportErrorType.Info)
             ElseIf internalStatus = 4 Then
-                WriteReport("Cannot contacting the worksite, import process cannot continue with out connection to WORKSITE ... Import aborted", 0)
+                WriteReport("Cannot contacting the worksite, import process cannot continue with out connection to WORKSITE ... Import aborted", enumReportErrorType.Info)
                 Throw New Exception("Cannot contact WORKSITE, please check your LOGIN DETAILS or contact your WORKSITE administrator")
 
             End If
@@ -73,30 +73,30 @@ Public Class MainClass
             '****************************************************************************
             'Checking if there are any files for import
             '****************************************************************************
-            WriteReport("Optimising METADATA, please wait... ", 0)
+            WriteReport("Optimising METADATA, please wait... ", enumReportErrorType.Info)
 
             ' GetMetadataFilesCount fills filelist and filearraycount, which ProcessMETADATAFiles
             ' reads.
             GetMetadataFilesCount()
 
             If internalStatus = 9 Then
-                WriteReport("Cannot locate METADATA, there is nothing to be imported at this time...", 0)
+                WriteReport("Cannot locate METADATA, there is nothing to be imported at this time...", enumReportErrorType.Info)
             End If
 
-            WriteReport("Optimising METADATA, please wait... done", 0)
+            WriteReport("Optimising METADATA, please wait... done", enumReportErrorType.Info)
 
             '****************************************************************************
             'Prcoessing format PB file to loading structures
             '****************************************************************************
 
             If internalStatus = 0 Then
-                WriteReport("Prcessing METADATA, please wait... ", 0)
+                WriteReport("Prcessing METADATA, please wait... ", enumReportErrorType.Info)
             End If
 
             ProcessMETADATAFiles()
 
             If internalStatus = 0 Then
-                WriteReport("Import process end... ", 0)
+                WriteReport("Import process end... ", enumReportErrorType.Info)
             End If
 
 
@@ -104,14 +104,14 @@ Public Class MainClass
             'Logout from worksite
             '****************************************************************************
 
-            WriteReport("Loging out from Worksite, please wait...", 0)
+            WriteReport("Loging out from Worksite, please wait...", enumReportErrorType.Info)
             ' Logout is skipped when an earlier step throws, because the Catch comes after this
             ' call.
             LogoutFromInterwoven()
 
         Catch ex As Exception
             ' Error lines throughout use -1 as the second WriteReport argument, and progress lines
-            ' use 0.
+            ' use enumReportErrorType.Info.
             WriteReport("RunImportUsingPBFiles - error: " & ex.Message, -1)
         End Try
 
@@ -129,18 +129,18 @@ Public Class MainClass
 
         Try
 
-            WriteReport("executing ...", 0)
+            WriteReport("executing ...", enumReportErrorType.Info)
 
             internalStatus = 0
 
-            WriteReport("Create worksite object ...", 0)
+            WriteReport("Create worksite object ...", enumReportErrorType.Info)
             pDMS = New ManDMS
 
             Dim vlogonDMS As String
             Dim vlogonName As String
             Dim vlogonPassword As String
 
-            WriteReport("Checking the login details ...", 0)
+            WriteReport("Checking the login details ...", enumReportErrorType.Info)
 
             ' All three arguments empty means use glogondms, glogonname and glogonpassword. If any
             ' one is given, all three come from the arguments.
@@ -154,21 +154,21 @@ Public Class MainClass
                 vlogonPassword = inPass
             End If
 
-            WriteReport("Create session details ...", 0)
+            WriteReport("Create session details ...", enumReportErrorType.Info)
             pSessions = pDMS.Sessions
 
             pSession = pSessions.Add(vlogonDMS)
-            WriteReport("Try the Login to interwoven on dms : " & glogondms & " using userid:" & vlogonName, 0)
+            WriteReport("Try the Login to interwoven on dms : " & glogondms & " using userid:" & vlogonName, enumReportErrorType.Info)
 
             pSession.Login(vlogonName, vlogonPassword)
 
             ' Success is judged by Connected after Login returns. A session that is not connected
             ' sets internalStatus 4.
             If pSession.Connected Then
-                WriteReport("Login to interwoven was Successful on dms : " & glogondms, 0)
+                WriteReport("Login to interwoven was Successful on dms : " & glogondms, enumReportErrorType.Info)
                 Return True
             Else
-                WriteReport("Login to interwoven was not successful - Import routine can not proceed", 0)
+                WriteReport("Login to interwoven was not successful - Import routine can not proceed", enumReportErrorType.Info)
                 internalStatus = 4
                 Return False
             End If
@@ -188,12 +188,12 @@ Public Class MainClass
 
     Friend Sub LogoutFromInterwoven()
 
-        WriteReport("Loging out from interwoven ...", 0)
+        WriteReport("Loging out from interwoven ...", enumReportErrorType.Info)
         ' Logout runs only when a session object exists, which includes one left by a failed
         ' login.
         If pSession Is Nothing = False Then
             pSession.Logout()
-            WriteReport("Log out from interwoven ... successful", 0)
+            WriteReport("Log out from interwoven ... successful", enumReportErrorType.Info)
         End If
 
     End Sub
@@ -245,9 +245,9 @@ Public Class MainClass
 
         vUseDMS = gdatabase
 
-        WriteReport("Contacting current database: " & vUseDMS, 0)
+        WriteReport("Contacting current database: " & vUseDMS, enumReportErrorType.Info)
 
-        WriteReport("current Workspace: " & oFileProfile.DocWorkspace, 0)
+        WriteReport("current Workspace: " & oFileProfile.DocWorkspace, enumReportErrorType.Info)
 
         oFolder = Nothing
         oSubFolders = Nothing
@@ -259,9 +259,9 @@ Public Class MainClass
                 ' Up to three new logins are tried with the configured credentials. A session that
                 ' stays unconnected ends this file with internalStatus 8.
                 cont = False
-                WriteReport("No session available - Attempting to established connection ...", 0)
+                WriteReport("No session available - Attempting to established connection ...", enumReportErrorType.Info)
                 For vConnectAttempt = 1 To 3
-                    WriteReport("Attempting to established connection " & vConnectAttempt & " of 3 ...", 0)
+                    WriteReport("Attempting to established connection " & vConnectAttempt & " of 3 ...", enumReportErrorType.Info)
                     'force a dms log on so that 
                     LoginToInterwoven(glogondms, glogonname, glogonpassword)
                     If pSession.Connected Then
@@ -276,7 +276,7 @@ Public Class MainClass
                     WriteReport("The session cannot be established - import routine can not continue", -1)
                     Return -1
                 Else
-                    WriteReport("Session available - session status: " & pSession.Connected, 0)
+                    WriteReport("Session available - session status: " & pSession.Connected, enumReportErrorType.Info)
                 End If
             End If
 
@@ -297,41 +297,41 @@ Public Class MainClass
 
                 ' A workspace of "cchnovalue" skips this whole block, so the document is checked
                 ' in with no folder link.
-                WriteReport("Optimising components to search under database: " & oDatabase.Name, 0)
+                WriteReport("Optimising components to search under database: " & oDatabase.Name, enumReportErrorType.Info)
 
                 'Specify the name of the database to search. 
                 vDMSString.Add(oDatabase.Name)
 
                 'Instantiate the FolderSearchParameters object. 
                 oFolderParams = pDMS.CreateFolderSearchParameters()
-                WriteReport("Optimising the Folder search parameters to search under database: " & oDatabase.Name, 0)
+                WriteReport("Optimising the Folder search parameters to search under database: " & oDatabase.Name, enumReportErrorType.Info)
 
                 'Instantiate a ProfileSearchParameters object. 
                 vProfParams = pDMS.CreateProfileSearchParameters()
-                WriteReport("Optimising the Profile search parameters to search under database: " & oDatabase.Name, 0)
+                WriteReport("Optimising the Profile search parameters to search under database: " & oDatabase.Name, enumReportErrorType.Info)
 
                 'Instantiate a WorkspaceSearchParameters object. 
                 vWorkspaceParams = pDMS.CreateWorkspaceSearchParameters()
-                WriteReport("Optimising the Workspace search parameters to search under database: " & oDatabase.Name, 0)
+                WriteReport("Optimising the Workspace search parameters to search under database: " & oDatabase.Name, enumReportErrorType.Info)
 
-                WriteReport("Components optimised ...processing", 0)
+                WriteReport("Components optimised ...processing", enumReportErrorType.Info)
 
                 'Specify the attributes and their desired values. 
-                WriteReport("Searching for the Workspace: " & oFileProfile.DocWorkspace & " using Unique Custom1 value: " & oFileProfile.DocCustom1, 0)
+                WriteReport("Searching for the Workspace: " & oFileProfile.DocWorkspace & " using Unique Custom1 value: " & oFileProfile.DocCustom1, enumReportErrorType.Info)
 
-                WriteReport("Adding " & oFileProfile.DocCustom1 & " to profile parameters", 0)
+                WriteReport("Adding " & oFileProfile.DocCustom1 & " to profile parameters", enumReportErrorType.Info)
                 ' Level 1 puts Custom1 in the profile parameters and the workspace name in the
                 ' workspace parameters, and a workspace must match both.
                 vProfParams.Add(imProfileAttributeID.imProfileCustom1, oFileProfile.DocCustom1)
 
-                WriteReport("Adding " & oFileProfile.DocWorkspace & " to profile parameters", 0)
+                WriteReport("Adding " & oFileProfile.DocWorkspace & " to profile parameters", enumReportErrorType.Info)
                 ' The quotes make the name one exact phrase. For example, Smith v Jones becomes
                 ' "Smith v Jones". Level 2 searches the name without quotes.
                 vWorkspaceParams.Add(imFolderAttributeID.imFolderName, """" & oFileProfile.DocWorkspace & """")
 
                 ' Execute search- This search uses Custom 1 (Archive ID) to identify the workspace desenation,
                 ' this is the most secure value to identify the destination name as it is Unique
-                WriteReport("Execute LEVEL 1 search  ...", 0)
+                WriteReport("Execute LEVEL 1 search  ...", enumReportErrorType.Info)
 
                 Try
                     ' Each level logs its own component name, so the report shows which search
@@ -343,7 +343,7 @@ Public Class MainClass
 
                 'if we do not fined the workspace with the above then try to refine a little
                 If oWorkspaces.Empty = True Then
-                    WriteReport("LEVEL 1 search failed ... Try LEVEL 2 search ...", 0)
+                    WriteReport("LEVEL 1 search failed ... Try LEVEL 2 search ...", enumReportErrorType.Info)
 
                     'clear out the profile search
                     vWorkspaceParams.Clear()
@@ -362,8 +362,8 @@ Public Class MainClass
 
                     If oWorkspaces.Empty = True Then
 
-                        WriteReport("LEVEL 2 search failed ... Try LEVEL 3 search ...", 0)
-                        WriteReport("Optimising Level 3 parameters ...", 0)
+                        WriteReport("LEVEL 2 search failed ... Try LEVEL 3 search ...", enumReportErrorType.Info)
+                        WriteReport("Optimising Level 3 parameters ...", enumReportErrorType.Info)
 
                         'clear out all the previous definitions.
                         vWorkspaceParams.Clear()
@@ -372,12 +372,12 @@ Public Class MainClass
 
                         '''''''''''''''''''''''''
                         'Specify the attributes and their desired values. 
-                        WriteReport("Adding " & oFileProfile.DocCustom2 & " to profile parameters", 0)
+                        WriteReport("Adding " & oFileProfile.DocCustom2 & " to profile parameters", enumReportErrorType.Info)
                         ' vProfParams still holds Custom1 from level 1, so level 3 matches
                         ' Custom1, Custom2 and Custom3 together with no name condition.
                         vProfParams.Add(imProfileAttributeID.imProfileCustom2, oFileProfile.DocCustom2)
 
-                        WriteReport("Adding " & oFileProfile.DocCustom3 & " to profile parameters", 0)
+                        WriteReport("Adding " & oFileProfile.DocCustom3 & " to profile parameters", enumReportErrorType.Info)
                         vProfParams.Add(imProfileAttributeID.imProfileCustom3, oFileProfile.DocCustom3)
 
                         ' Execute search
@@ -394,8 +394,8 @@ Public Class MainClass
                     ' This test is outside the level 3 block, so level 4 runs whenever the result
                     ' is still empty after level 2 or level 3.
                     If oWorkspaces.Empty = True Then
-                        WriteReport("LEVEL 3 search failed ... Try LEVEL 4 search ...", 0)
-                        WriteReport("Optimising Level 4 parameters ...", 0)
+                        WriteReport("LEVEL 3 search failed ... Try LEVEL 4 search ...", enumReportErrorType.Info)
+                        WriteReport("Optimising Level 4 parameters ...", enumReportErrorType.Info)
                         'clear out all the previous definitions.
                         vWorkspaceParams.Clear()
                         ' Level 4 clears both parameter sets and searches on Custom1 alone, so it
@@ -403,7 +403,7 @@ Public Class MainClass
                         vProfParams.Clear()
 
                         'add further search parameters
-                        WriteReport("Adding " & oFileProfile.DocCustom1 & " to profile parameters", 0)
+                        WriteReport("Adding " & oFileProfile.DocCustom1 & " to profile parameters", enumReportErrorType.Info)
                         vProfParams.Add(imProfileAttributeID.imProfileCustom1, oFileProfile.DocCustom1)
 
                         ' Execute search
@@ -422,12 +422,12 @@ Public Class MainClass
                     ' with errorvalue 202. Any other value jumps ahead with startWSFLag still 0,
                     ' which skips the folder search, and with no folder to link the document to.
                     If Not oFileProfile.DocCheckinAll = "cchnovalue" Then
-                        WriteReport("The Workspace defined does not exist - Proceed to 'File into All Workspace' instead", 0)
+                        WriteReport("The Workspace defined does not exist - Proceed to 'File into All Workspace' instead", enumReportErrorType.Info)
                         bFolderNotInUse = True
                         GoTo StartSubFolder
                     Else
                         'clear down and get out completely
-                        WriteReport("The Workspace defined does not exist - exiting routine - No instruction to 'File to All Workspace'", 0)
+                        WriteReport("The Workspace defined does not exist - exiting routine - No instruction to 'File to All Workspace'", enumReportErrorType.Info)
                         ' errorvalue 202 becomes the "workspace not exists" reason line in the
                         ' Finally block.
                         errorvalue = 202
@@ -436,24 +436,24 @@ Public Class MainClass
                     End If
                 End If
 
-                WriteReport(oWorkspaces.Count & " Workspace found ...", 0)
+                WriteReport(oWorkspaces.Count & " Workspace found ...", enumReportErrorType.Info)
 
                 'If more than one workspace identified then we need to apply further tests
                 If oWorkspaces.Count > 1 Then
                     ' Several hits are narrowed by adding Custom2 and Custom3 to the profile
                     ' parameters already set. The workspace name is cleared, so this match rests
                     ' on custom values only.
-                    WriteReport("More than 1 workspace found, executing LEVEL 3 search ...", 0)
-                    WriteReport("Optimising Level 3 parameters ...", 0)
+                    WriteReport("More than 1 workspace found, executing LEVEL 3 search ...", enumReportErrorType.Info)
+                    WriteReport("Optimising Level 3 parameters ...", enumReportErrorType.Info)
 
                     'clear out all the previous definitions.
                     vWorkspaceParams.Clear()
 
                     'Specify the attributes and their desired values. 
-                    WriteReport("Adding " & oFileProfile.DocCustom2 & " to profile parameters", 0)
+                    WriteReport("Adding " & oFileProfile.DocCustom2 & " to profile parameters", enumReportErrorType.Info)
                     vProfParams.Add(imProfileAttributeID.imProfileCustom2, oFileProfile.DocCustom2)
 
-                    WriteReport("Adding " & oFileProfile.DocCustom3 & " to profile parameters", 0)
+                    WriteReport("Adding " & oFileProfile.DocCustom3 & " to profile parameters", enumReportErrorType.Info)
                     vProfParams.Add(imProfileAttributeID.imProfileCustom3, oFileProfile.DocCustom3)
 
                     ' Execute search
@@ -467,10 +467,10 @@ Public Class MainClass
 
                 If oWorkspaces.Empty = True Then
                     If Not oFileProfile.DocCheckinAll = "cchnovalue" Then
-                        WriteReport("Can not find specific Workspace to file the document - Proceed to 'File into All Workspace' instead", 0)
+                        WriteReport("Can not find specific Workspace to file the document - Proceed to 'File into All Workspace' instead", enumReportErrorType.Info)
                     Else
                         'clear down and get out completely
-                        WriteReport("Can not find specific Workspace to file the document - exiting routine - No instruction to 'File to All Workspace'", 0)
+                        WriteReport("Can not find specific Workspace to file the document - exiting routine - No instruction to 'File to All Workspace'", enumReportErrorType.Info)
                         errorvalue = 202
                         startWSFLag = 0
                         Return -1
@@ -479,7 +479,7 @@ Public Class MainClass
 
                 ' ItemByIndex is 1-based, so the index Count names the last workspace in the
                 ' result.
-                WriteReport(("Workspace " & oWorkspaces.ItemByIndex(oWorkspaces.Count).Name & " found - locating " & oFileProfile.DocFolder & " folder"), 0)
+                WriteReport(("Workspace " & oWorkspaces.ItemByIndex(oWorkspaces.Count).Name & " found - locating " & oFileProfile.DocFolder & " folder"), enumReportErrorType.Info)
                 ' Setting startWSFLag to 1 is the only way into the folder search. The jump from
                 ' the empty-workspace branch arrives with 0.
                 startWSFLag = 1
@@ -506,7 +506,7 @@ StartSubFolder:
                     ' workspace replaces one found in an earlier workspace.
                     For X = 1 To oWorkspaces.Count
 
-                        WriteReport("Execute folder search ...", 0)
+                        WriteReport("Execute folder search ...", enumReportErrorType.Info)
 
                         'start searching the sub folder from the root of the workspace
                         oSubFolders = oWorkspaces.ItemByIndex(X).SubFolders
@@ -524,13 +524,13 @@ StartSubFolder:
                             ' above 1) is walked level by level. "Letters" (UBound 0) and
                             ' "Letters\Incoming" (UBound 1) are each compared as one whole name
                             ' against the top-level folders.
-                            WriteReport("Searching for more than one folder ...", 0)
+                            WriteReport("Searching for more than one folder ...", enumReportErrorType.Info)
                             For Y = 1 To UBound(vThisFolder)
                                 ' With more than one folder at this level, FindFolder picks the
                                 ' branch by name. With a single folder, that folder's name must
                                 ' equal the segment.
                                 If oSubFolders.Count > 1 Then
-                                    WriteReport("Find folder in the stack ... " & vThisFolder(Y), 0)
+                                    WriteReport("Find folder in the stack ... " & vThisFolder(Y), enumReportErrorType.Info)
 
                                     'PB-100
                                     ' Call the new function to find the target workspace by searching through the folder in the workspace.
@@ -541,17 +541,17 @@ StartSubFolder:
                                     ' A hit replaces oSubFolders, so the next segment is looked up
                                     ' inside the folder just found.
                                     If Not oThisFolder Is Nothing Then
-                                        WriteReport("More than one folder found in " & vThisFolder(Y) & "; searching subfolder for mathing folder ...", 0)
+                                        WriteReport("More than one folder found in " & vThisFolder(Y) & "; searching subfolder for mathing folder ...", enumReportErrorType.Info)
                                         oSubFolders = oThisFolder
 
                                     Else
-                                        WriteReport("Folder " & vThisFolder(Y) & " ...found - matching identity of the folder", 0)
+                                        WriteReport("Folder " & vThisFolder(Y) & " ...found - matching identity of the folder", enumReportErrorType.Info)
                                         'searching for identic folder because from the stack we cannot get one.
                                         If oSubFolders.ItemByIndex(oSubFolders.Count).Name = vThisFolder(Y) Then
                                             ' Only the last folder in this level's list is
                                             ' compared by name.
                                             oFolder = oSubFolders.ItemByIndex(oSubFolders.Count)
-                                            WriteReport("Folder " & oFolder.Name & " ...match", 0)
+                                            WriteReport("Folder " & oFolder.Name & " ...match", enumReportErrorType.Info)
                                         End If
 
                                     End If
@@ -562,14 +562,14 @@ StartSubFolder:
                                         ' If this level has fewer folders than the path has
                                         ' segments, the walk stops. oFolder keeps any match made
                                         ' at an earlier level.
-                                        WriteReport("The destination folder count not the same with source folder ... cannot continue", 0)
+                                        WriteReport("The destination folder count not the same with source folder ... cannot continue", enumReportErrorType.Info)
                                         Exit For
                                     End If
 
-                                    WriteReport("Searching and matching the folder " & vThisFolder(Y), 0)
+                                    WriteReport("Searching and matching the folder " & vThisFolder(Y), enumReportErrorType.Info)
                                     If oSubFolders.ItemByIndex(oSubFolders.Count).Name = vThisFolder(Y) Then
                                         oFolder = oSubFolders.ItemByIndex(oSubFolders.Count)
-                                        WriteReport("Folder " & oFolder.Name & " ...match", 0)
+                                        WriteReport("Folder " & oFolder.Name & " ...match", enumReportErrorType.Info)
                                     Else
                                         ' A name mismatch ends the walk, and oFolder keeps
                                         ' whatever the earlier levels matched.
@@ -579,17 +579,17 @@ StartSubFolder:
                                 End If
                             Next
                         Else
-                            WriteReport("Searching for folder " & oFileProfile.DocFolder & " ...", 0)
+                            WriteReport("Searching for folder " & oFileProfile.DocFolder & " ...", enumReportErrorType.Info)
                             If oSubFolders.Count > 0 Then
 
                                 'go through folders to find the one we are interested in.
                                 For Y = 1 To oSubFolders.Count
-                                    WriteReport("Processing folder " & oSubFolders.ItemByIndex(Y).Name, 0)
+                                    WriteReport("Processing folder " & oSubFolders.ItemByIndex(Y).Name, enumReportErrorType.Info)
                                     ' The first top-level folder whose name equals the whole
                                     ' DocFolder string is taken.
                                     If oSubFolders.ItemByIndex(Y).Name = oFileProfile.DocFolder Then
                                         oFolder = oSubFolders.ItemByIndex(Y)
-                                        WriteReport("Folder " & oFolder.Name & " ...found", 0)
+                                        WriteReport("Folder " & oFolder.Name & " ...found", enumReportErrorType.Info)
                                         'we have found the folder that we want, so get out
                                         Exit For
                                     End If
@@ -605,7 +605,7 @@ StartSubFolder:
                 If oFolder Is Nothing Then
                     'PB-73
                     If Not oFileProfile.DocCheckinAll = "cchnovalue" Then
-                        WriteReport("Destination folder does not exist - Proceed to 'File into All Workspace' instead", 0)
+                        WriteReport("Destination folder does not exist - Proceed to 'File into All Workspace' instead", enumReportErrorType.Info)
                         ' bFolderNotInUse makes the linking step after check-in skip the folder,
                         ' so the document goes into the database only.
                         bFolderNotInUse = True
@@ -613,7 +613,7 @@ StartSubFolder:
                         'File in was we resolved the workspace
                     Else
                         'clear down and get out completely
-                        WriteReport("Destination folder does not exist - exiting routine - No instruction to 'File to All Workspace'", 0)
+                        WriteReport("Destination folder does not exist - exiting routine - No instruction to 'File to All Workspace'", enumReportErrorType.Info)
                         ' errorvalue 205 becomes the "folder not exists" reason line in the
                         ' Finally block.
                         errorvalue = 205
@@ -636,16 +636,16 @@ StartAllFolder:
 
             'Set the attributes of the document - into which to checkin your Word document
             'check that this filed is in fact used
-            WriteReport("Set attribute docname: " & oFileProfile.DocName, 0)
+            WriteReport("Set attribute docname: " & oFileProfile.DocName, enumReportErrorType.Info)
             ' A blank name falls back to gdefaultname, so every document gets a description.
             If Not oFileProfile.DocName = "cchnovalue" Then
                 oDocument.SetAttributeByID(imProfileAttributeID.imProfileDescription, oFileProfile.DocName)
             Else
                 oDocument.SetAttributeByID(imProfileAttributeID.imProfileDescription, gdefaultname)
-                WriteReport("Set attribute docname: " & oFileProfile.DocName, 0)
+                WriteReport("Set attribute docname: " & oFileProfile.DocName, enumReportErrorType.Info)
             End If
 
-            WriteReport("Set attribute author: " & oFileProfile.DocAuthor, 0)
+            WriteReport("Set attribute author: " & oFileProfile.DocAuthor, enumReportErrorType.Info)
             ' Author is optional, but a given author must exist as a user in this database. An
             ' unknown author aborts with internalStatus 5.
             If Not oFileProfile.DocAuthor = "cchnovalue" Then
@@ -660,7 +660,7 @@ StartAllFolder:
                     oDocument.SetAttributeByID(imProfileAttributeID.imProfileAuthor, oFileProfile.DocAuthor)
                 End If
             End If
-            WriteReport("Set attribute operator: " & oFileProfile.DocOperator, 0)
+            WriteReport("Set attribute operator: " & oFileProfile.DocOperator, enumReportErrorType.Info)
             ' Operator, type, class and Custom1 are required. The "cchnovalue" marker in any of
             ' them aborts before check-in with internalStatus 5.
             If Not oFileProfile.DocOperator = "cchnovalue" Then
@@ -671,7 +671,7 @@ StartAllFolder:
                 Return -1
                 'default is manatory for this operation - so do not upload if it fails
             End If
-            WriteReport("Set attribute type: " & oFileProfile.DocType, 0)
+            WriteReport("Set attribute type: " & oFileProfile.DocType, enumReportErrorType.Info)
             If Not oFileProfile.DocType = "cchnovalue" Then
                 oDocument.SetAttributeByID(imProfileAttributeID.imProfileType, oFileProfile.DocType)
             Else
@@ -680,7 +680,7 @@ StartAllFolder:
                 Return -1
             End If
 
-            WriteReport("Set attribute class: " & oFileProfile.DocClass, 0)
+            WriteReport("Set attribute class: " & oFileProfile.DocClass, enumReportErrorType.Info)
             If Not oFileProfile.DocClass = "cchnovalue" Then
                 'apply the default here of the client id is not found
                 oDocument.SetAttributeByID(imProfileAttributeID.imProfileClass, oFileProfile.DocClass)
@@ -694,7 +694,7 @@ StartAllFolder:
 
             '20070309 - if all else fails, this one has to be used to provide some sort of security.
             '	20070907 - -1 security does not work, so overriding the value defined in pb file
-            WriteReport("Set attribute security: " & oFileProfile.DocDefaultSecurity, 0)
+            WriteReport("Set attribute security: " & oFileProfile.DocDefaultSecurity, enumReportErrorType.Info)
             ' Default security is applied only when the lookup finds the value among enabled
             ' entries. An unmatched value is dropped without a log entry.
             If Not oFileProfile.DocDefaultSecurity = "cchnovalue" Then
@@ -707,17 +707,17 @@ StartAllFolder:
             End If
 
 
-            WriteReport("Set attribute location: " & oFileProfile.DocFolder, 0)
+            WriteReport("Set attribute location: " & oFileProfile.DocFolder, enumReportErrorType.Info)
             If Not oFileProfile.DocFolder = "cchnovalue" Then
                 oDocument.SetAttributeByID(imProfileAttributeID.imProfileLocation, oFileProfile.DocFolder)
             End If
 
-            WriteReport("Set attribute subclass: " & oFileProfile.DocSubClass, 0)
+            WriteReport("Set attribute subclass: " & oFileProfile.DocSubClass, enumReportErrorType.Info)
             If Not oFileProfile.DocSubClass = "cchnovalue" Then
                 oDocument.SetAttributeByID(imProfileAttributeID.imProfileSubClass, oFileProfile.DocSubClass)
             End If
 
-            WriteReport("Set attribute custom1: " & oFileProfile.DocCustom1, 0)
+            WriteReport("Set attribute custom1: " & oFileProfile.DocCustom1, enumReportErrorType.Info)
             'test the class codes always and try to fall back to generic codes
             If Not oFileProfile.DocCustom1 = "cchnovalue" Then
                 ' Custom1 and Custom2 must match an enabled lookup entry by ID, or the file is
@@ -736,7 +736,7 @@ StartAllFolder:
                 Return -1
             End If
 
-            WriteReport("Set attribute custom2: " & oFileProfile.DocCustom2, 0)
+            WriteReport("Set attribute custom2: " & oFileProfile.DocCustom2, enumReportErrorType.Info)
             If Not oFileProfile.DocCustom2 = "cchnovalue" Then
                 oAttribs = oDatabase.SearchCustomAttributes(oFileProfile.DocCustom2, imProfileAttributeID.imProfileCustom2, imSearchAttributeType.imSearchID, imSearchEnabledDisabled.imSearchEnabledOnly, True)
                 If oAttribs.Count > 0 Then
@@ -748,7 +748,7 @@ StartAllFolder:
                 End If
             End If
 
-            WriteReport("Set attribute custom3: " & oFileProfile.DocCustom3, 0)
+            WriteReport("Set attribute custom3: " & oFileProfile.DocCustom3, enumReportErrorType.Info)
             ' From Custom3 to Custom12, an unmatched value sets internalStatus 5 but does not stop
             ' the routine. The field is left unset and the document is still checked in.
             If Not oFileProfile.DocCustom3 = "cchnovalue" Then
@@ -763,7 +763,7 @@ StartAllFolder:
                 End If
             End If
 
-            WriteReport("Set attribute custom4: " & oFileProfile.DocCustom4, 0)
+            WriteReport("Set attribute custom4: " & oFileProfile.DocCustom4, enumReportErrorType.Info)
             If Not oFileProfile.DocCustom4 = "cchnovalue" Then
                 oAttribs = oDatabase.SearchCustomAttributes(oFileProfile.DocCustom4, imProfileAttributeID.imProfileCustom4, imSearchAttributeType.imSearchID, imSearchEnabledDisabled.imSearchEnabledOnly, True)
                 'used where mandotory
@@ -776,7 +776,7 @@ StartAllFolder:
                 End If
             End If
 
-            WriteReport("Set attribute custom5: " & oFileProfile.DocCustom5, 0)
+            WriteReport("Set attribute custom5: " & oFileProfile.DocCustom5, enumReportErrorType.Info)
             If Not oFileProfile.DocCustom5 = "cchnovalue" Then
                 oAttribs = oDatabase.SearchCustomAttributes(oFileProfile.DocCustom5, imProfileAttributeID.imProfileCustom5, imSearchAttributeType.imSearchID, imSearchEnabledDisabled.imSearchEnabledOnly, True)
                 'used where mandotory
@@ -789,7 +789,7 @@ StartAllFolder:
                 End If
             End If
 
-            WriteReport("Set attribute custom6: " & oFileProfile.DocCustom6, 0)
+            WriteReport("Set attribute custom6: " & oFileProfile.DocCustom6, enumReportErrorType.Info)
             If Not oFileProfile.DocCustom6 = "cchnovalue" Then
                 oAttribs = oDatabase.SearchCustomAttributes(oFileProfile.DocCustom6, imProfileAttributeID.imProfileCustom6, imSearchAttributeType.imSearchID, imSearchEnabledDisabled.imSearchEnabledOnly, True)
                 'used where mandotory
@@ -802,7 +802,7 @@ StartAllFolder:
                 End If
             End If
 
-            WriteReport("Set attribute custom7: " & oFileProfile.DocCustom7, 0)
+            WriteReport("Set attribute custom7: " & oFileProfile.DocCustom7, enumReportErrorType.Info)
             If Not oFileProfile.DocCustom7 = "cchnovalue" Then
                 oAttribs = oDatabase.SearchCustomAttributes(oFileProfile.DocCustom7, imProfileAttributeID.imProfileCustom7, imSearchAttributeType.imSearchID, imSearchEnabledDisabled.imSearchEnabledOnly, True)
                 'used where mandotory
@@ -815,7 +815,7 @@ StartAllFolder:
                 End If
             End If
 
-            WriteReport("Set attribute custom8: " & oFileProfile.DocCustom8, 0)
+            WriteReport("Set attribute custom8: " & oFileProfile.DocCustom8, enumReportErrorType.Info)
             If Not oFileProfile.DocCustom8 = "cchnovalue" Then
                 oAttribs = oDatabase.SearchCustomAttributes(oFileProfile.DocCustom8, imProfileAttributeID.imProfileCustom8, imSearchAttributeType.imSearchID, imSearchEnabledDisabled.imSearchEnabledOnly, True)
                 'used where mandotory
@@ -828,7 +828,7 @@ StartAllFolder:
                 End If
             End If
 
-            WriteReport("Set attribute custom9: " & oFileProfile.DocCustom9, 0)
+            WriteReport("Set attribute custom9: " & oFileProfile.DocCustom9, enumReportErrorType.Info)
             If Not oFileProfile.DocCustom9 = "cchnovalue" Then
                 oAttribs = oDatabase.SearchCustomAttributes(oFileProfile.DocCustom9, imProfileAttributeID.imProfileCustom9, imSearchAttributeType.imSearchID, imSearchEnabledDisabled.imSearchEnabledOnly, True)
                 'used where mandotory
@@ -841,7 +841,7 @@ StartAllFolder:
                 End If
             End If
 
-            WriteReport("Set attribute custom10: " & oFileProfile.DocCustom10, 0)
+            WriteReport("Set attribute custom10: " & oFileProfile.DocCustom10, enumReportErrorType.Info)
             If Not oFileProfile.DocCustom10 = "cchnovalue" Then
                 oAttribs = oDatabase.SearchCustomAttributes(oFileProfile.DocCustom10, imProfileAttributeID.imProfileCustom10, imSearchAttributeType.imSearchID, imSearchEnabledDisabled.imSearchEnabledOnly, True)
                 'used where mandotory
@@ -854,7 +854,7 @@ StartAllFolder:
                 End If
             End If
 
-            WriteReport("Set attribute custom11: " & oFileProfile.DocCustom11, 0)
+            WriteReport("Set attribute custom11: " & oFileProfile.DocCustom11, enumReportErrorType.Info)
             If Not oFileProfile.DocCustom11 = "cchnovalue" Then
                 oAttribs = oDatabase.SearchCustomAttributes(oFileProfile.DocCustom11, imProfileAttributeID.imProfileCustom11, imSearchAttributeType.imSearchID, imSearchEnabledDisabled.imSearchEnabledOnly, True)
                 'used where mandotory
@@ -867,7 +867,7 @@ StartAllFolder:
                 End If
             End If
 
-            WriteReport("Set attribute custom12: " & oFileProfile.DocCustom12, 0)
+            WriteReport("Set attribute custom12: " & oFileProfile.DocCustom12, enumReportErrorType.Info)
             If Not oFileProfile.DocCustom12 = "cchnovalue" Then
                 oAttribs = oDatabase.SearchCustomAttributes(oFileProfile.DocCustom12, imProfileAttributeID.imProfileCustom12, imSearchAttributeType.imSearchID, imSearchEnabledDisabled.imSearchEnabledOnly, True)
                 'used where mandotory
@@ -880,25 +880,25 @@ StartAllFolder:
                 End If
             End If
 
-            WriteReport("Set attribute custom13: " & oFileProfile.DocCustom13, 0)
+            WriteReport("Set attribute custom13: " & oFileProfile.DocCustom13, enumReportErrorType.Info)
             ' Custom13 to Custom16 and Custom21 to Custom28 are written as given, with no lookup
             ' check.
             If Not oFileProfile.DocCustom13 = "cchnovalue" Then
                 oDocument.SetAttributeByID(imProfileAttributeID.imProfileCustom13, oFileProfile.DocCustom13)
             End If
-            WriteReport("Set attribute custom14: " & oFileProfile.DocCustom14, 0)
+            WriteReport("Set attribute custom14: " & oFileProfile.DocCustom14, enumReportErrorType.Info)
             If Not oFileProfile.DocCustom14 = "cchnovalue" Then
                 oDocument.SetAttributeByID(imProfileAttributeID.imProfileCustom14, oFileProfile.DocCustom14)
             End If
-            WriteReport("Set attribute custom15: " & oFileProfile.DocCustom15, 0)
+            WriteReport("Set attribute custom15: " & oFileProfile.DocCustom15, enumReportErrorType.Info)
             If Not oFileProfile.DocCustom15 = "cchnovalue" Then
                 oDocument.SetAttributeByID(imProfileAttributeID.imProfileCustom15, oFileProfile.DocCustom15)
             End If
-            WriteReport("Set attribute custom16: " & oFileProfile.DocCustom16, 0)
+            WriteReport("Set attribute custom16: " & oFileProfile.DocCustom16, enumReportErrorType.Info)
             If Not oFileProfile.DocCustom16 = "cchnovalue" Then
                 oDocument.SetAttributeByID(imProfileAttributeID.imProfileCustom16, oFileProfile.DocCustom16)
             End If
-            WriteReport("Set attribute custom17: " & oFileProfile.DocCustom17, 0)
+            WriteReport("Set attribute custom17: " & oFileProfile.DocCustom17, enumReportErrorType.Info)
             If Not oFileProfile.DocCustom17 = "cchnovalue" Then
                 ' For Custom17 to Custom20, a value equal to 0 is skipped, as well as the blank
                 ' marker.
@@ -907,7 +907,7 @@ StartAllFolder:
                 End If
             End If
 
-            WriteReport("Set attribute custom18: " & oFileProfile.DocCustom18, 0)
+            WriteReport("Set attribute custom18: " & oFileProfile.DocCustom18, enumReportErrorType.Info)
             If Not oFileProfile.DocCustom18 = "cchnovalue" Then
                 If Not oFileProfile.DocCustom18 = 0 Then
                     oDocument.SetAttributeByID(imProfileAttributeID.imProfileCustom18, oFileProfile.DocCustom18)
@@ -915,7 +915,7 @@ StartAllFolder:
             End If
 
             'start having issue with custom19 and custom20
-            WriteReport("Set attribute custom19: " & oFileProfile.DocCustom19, 0)
+            WriteReport("Set attribute custom19: " & oFileProfile.DocCustom19, enumReportErrorType.Info)
             If Not oFileProfile.DocCustom19 = "cchnovalue" Then
                 If Not oFileProfile.DocCustom19 = 0 Then
                     oDocument.SetAttributeByID(imProfileAttributeID.imProfileCustom19, oFileProfile.DocCustom19)
@@ -923,7 +923,7 @@ StartAllFolder:
             End If
 
             'start having issue with custom19 and custom20
-            WriteReport("Set attribute custom20: " & oFileProfile.DocCustom20, 0)
+            WriteReport("Set attribute custom20: " & oFileProfile.DocCustom20, enumReportErrorType.Info)
             If Not oFileProfile.DocCustom20 = "cchnovalue" Then
                 If Not oFileProfile.DocCustom20 = 0 Then
                     oDocument.SetAttributeByID(imProfileAttributeID.imProfileCustom20, oFileProfile.DocCustom20)
@@ -931,40 +931,40 @@ StartAllFolder:
             End If
 
 
-            WriteReport("Set attribute custom21: " & oFileProfile.DocCustom21, 0)
+            WriteReport("Set attribute custom21: " & oFileProfile.DocCustom21, enumReportErrorType.Info)
             If Not oFileProfile.DocCustom21 = "cchnovalue" Then
                 oDocument.SetAttributeByID(imProfileAttributeID.imProfileCustom21, oFileProfile.DocCustom21)
             End If
-            WriteReport("Set attribute custom22: " & oFileProfile.DocCustom22, 0)
+            WriteReport("Set attribute custom22: " & oFileProfile.DocCustom22, enumReportErrorType.Info)
             If Not oFileProfile.DocCustom22 = "cchnovalue" Then
                 oDocument.SetAttributeByID(imProfileAttributeID.imProfileCustom22, oFileProfile.DocCustom22)
             End If
-            WriteReport("Set attribute custom23: " & oFileProfile.DocCustom23, 0)
+            WriteReport("Set attribute custom23: " & oFileProfile.DocCustom23, enumReportErrorType.Info)
             If Not oFileProfile.DocCustom23 = "cchnovalue" Then
                 oDocument.SetAttributeByID(imProfileAttributeID.imProfileCustom23, oFileProfile.DocCustom23)
             End If
-            WriteReport("Set attribute custom24: " & oFileProfile.DocCustom24, 0)
+            WriteReport("Set attribute custom24: " & oFileProfile.DocCustom24, enumReportErrorType.Info)
             If Not oFileProfile.DocCustom24 = "cchnovalue" Then
                 oDocument.SetAttributeByID(imProfileAttributeID.imProfileCustom24, oFileProfile.DocCustom24)
             End If
-            WriteReport("Set attribute custom25: " & oFileProfile.DocCustom25, 0)
+            WriteReport("Set attribute custom25: " & oFileProfile.DocCustom25, enumReportErrorType.Info)
             If Not oFileProfile.DocCustom25 = "cchnovalue" Then
                 oDocument.SetAttributeByID(imProfileAttributeID.imProfileCustom25, oFileProfile.DocCustom25)
             End If
-            WriteReport("Set attribute custom26: " & oFileProfile.DocCustom26, 0)
+            WriteReport("Set attribute custom26: " & oFileProfile.DocCustom26, enumReportErrorType.Info)
             If Not oFileProfile.DocCustom26 = "cchnovalue" Then
                 oDocument.SetAttributeByID(imProfileAttributeID.imProfileCustom26, oFileProfile.DocCustom26)
             End If
-            WriteReport("Set attribute custom27: " & oFileProfile.DocCustom27, 0)
+            WriteReport("Set attribute custom27: " & oFileProfile.DocCustom27, enumReportErrorType.Info)
             If Not oFileProfile.DocCustom27 = "cchnovalue" Then
                 oDocument.SetAttributeByID(imProfileAttributeID.imProfileCustom27, oFileProfile.DocCustom27)
             End If
-            WriteReport("Set attribute custom28: " & oFileProfile.DocCustom28, 0)
+            WriteReport("Set attribute custom28: " & oFileProfile.DocCustom28, enumReportErrorType.Info)
             If Not oFileProfile.DocCustom28 = "cchnovalue" Then
                 oDocument.SetAttributeByID(imProfileAttributeID.imProfileCustom28, oFileProfile.DocCustom28)
             End If
 
-            WriteReport("Set attribute custom29: " & oFileProfile.DocCustom29, 0)
+            WriteReport("Set attribute custom29: " & oFileProfile.DocCustom29, enumReportErrorType.Info)
             If Not oFileProfile.DocCustom29 = "cchnovalue" Then
                 oAttribs = oDatabase.SearchCustomAttributes(oFileProfile.DocCustom29, imProfileAttributeID.imProfileCustom29, imSearchAttributeType.imSearchID, imSearchEnabledDisabled.imSearchEnabledOnly, True)
                 'used where mandotory
@@ -977,7 +977,7 @@ StartAllFolder:
                 End If
             End If
 
-            WriteReport("Set attribute custom30: " & oFileProfile.DocCustom30, 0)
+            WriteReport("Set attribute custom30: " & oFileProfile.DocCustom30, enumReportErrorType.Info)
             If Not oFileProfile.DocCustom30 = "cchnovalue" Then
                 oAttribs = oDatabase.SearchCustomAttributes(oFileProfile.DocCustom30, imProfileAttributeID.imProfileCustom30, imSearchAttributeType.imSearchID, imSearchEnabledDisabled.imSearchEnabledOnly, True)
                 'used where mandotory
@@ -993,7 +993,7 @@ StartAllFolder:
             'try to checkin the document first time around
             Try
 
-                WriteReport("Checkin Document " & oFileProfile.DocFilename & " ... ", 0)
+                WriteReport("Checkin Document " & oFileProfile.DocFilename & " ... ", enumReportErrorType.Info)
 
                 ' The document is created as new, and imDontKeepCheckedOut leaves it checked in
                 ' after the call.
@@ -1001,7 +1001,7 @@ StartAllFolder:
                 If objCheckInResult.Succeeded = True Then
                     ' If the checkin of the document succeeded, release the document's
                     ' global reference, and create a new global reference for the check-in clone
-                    WriteReport("Document imported into interwoven successfully", 0)
+                    WriteReport("Document imported into interwoven successfully", enumReportErrorType.Info)
                     GoTo FileDocToFolder
                 Else
                     ' Each profile error names the attribute ID the server refused, which points
@@ -1030,13 +1030,13 @@ FileDocToFolder:
             If bUseWorkspace And Not bFolderNotInUse Then
                 ' Linking adds a reference to the document in the folder's contents. It runs only
                 ' when a workspace path was taken and the folder was not given up on.
-                WriteReport("Linking document to folder", 0)
+                WriteReport("Linking document to folder", enumReportErrorType.Info)
                 Try
                     If oFolder Is Nothing = False Then
                         oDocuments = oFolder.Contents
                         oDocuments.AddDocumentReference(oDocument)
                     End If
-                    WriteReport("Linking document " & oFileProfile.DocName & " to folder " & oFolder.Name & " ... Done", 0)
+                    WriteReport("Linking document " & oFileProfile.DocName & " to folder " & oFolder.Name & " ... Done", enumReportErrorType.Info)
                 Catch ex As Exception
                     WriteReport("Linking document " & oFileProfile.DocName & " to folder " & oFolder.Name & " ... error", -1)
                 End Try
@@ -1079,9 +1079,9 @@ FileDocToFolder:
             End If
 
 
-            WriteReport(sErrorFileImport, 0) 'write the current status to file 
+            WriteReport(sErrorFileImport, enumReportErrorType.Info) 'write the current status to file 
 
-            WriteReport("Exiting import routine ....", 0)
+            WriteReport("Exiting import routine ....", enumReportErrorType.Info)
 
             ' metadataarray and oFileProfile are cleared on every exit, so each call works only
             ' with the profile built for it.
@@ -1139,7 +1139,7 @@ FileDocToFolder:
         ' metadataarray must already hold the parsed lines, because this routine never reads the
         ' metadata file itself.
         If metadataarray.Count <= 0 Then
-            WriteReport("METADATA components missing, import cannot continue.... abborting", 0)
+            WriteReport("METADATA components missing, import cannot continue.... abborting", enumReportErrorType.Info)
             Return -1
         End If
 
@@ -1148,14 +1148,14 @@ FileDocToFolder:
             If metadataarray.Count > 0 Then
                 'get the next meta file that we loaded
 
-                WriteReport("Creating file profile.... ", 0)
+                WriteReport("Creating file profile.... ", enumReportErrorType.Info)
 
                 ' Only the name part of the path is passed on. CreateFileProfile reads
                 ' metadataarray, not the file.
                 Call CreateFileProfile(New FileInfo(inFullPathsFileToCheckIn).Name)
 
             Else
-                WriteReport("METADATA components missing, import cannot continue.... abborting", 0)
+                WriteReport("METADATA components missing, import cannot continue.... abborting", enumReportErrorType.Info)
                 Return -1
             End If
 
@@ -1163,9 +1163,9 @@ FileDocToFolder:
 
         vUseDMS = gdatabase
 
-        WriteReport("Contacting current database: " & vUseDMS, 0)
+        WriteReport("Contacting current database: " & vUseDMS, enumReportErrorType.Info)
 
-        WriteReport("current Workspace: " & oFileProfile.DocWorkspace, 0)
+        WriteReport("current Workspace: " & oFileProfile.DocWorkspace, enumReportErrorType.Info)
 
         oDocumentFolder = Nothing
         oSubFolders = Nothing
@@ -1175,9 +1175,9 @@ FileDocToFolder:
             'attempts to filed in a workspace first!
             If Not pSession.Connected Then
                 cont = False
-                WriteReport("No session available - Attempting to established connection ...", 0)
+                WriteReport("No session available - Attempting to established connection ...", enumReportErrorType.Info)
                 For vConnectAttempt = 1 To 3
-                    WriteReport("Attempting to established connection " & vConnectAttempt & " of 3 ...", 0)
+                    WriteReport("Attempting to established connection " & vConnectAttempt & " of 3 ...", enumReportErrorType.Info)
 
                     'force a dms log on so that 
                     LoginToInterwoven(glogondms, glogonname, glogonpassword)
@@ -1193,7 +1193,7 @@ FileDocToFolder:
                     WriteReport("The session cannot be established - import routine can not continue", -1)
                     Return -1
                 Else
-                    WriteReport("Ssession available - session status: " & pSession.Connected, 0)
+                    WriteReport("Ssession available - session status: " & pSession.Connected, enumReportErrorType.Info)
                 End If
             End If
 
@@ -1210,39 +1210,39 @@ FileDocToFolder:
             ' Define folder related information
             If Not oFileProfile.DocWorkspace = "cchnovalue" Then
 
-                WriteReport("Optimising components to search under database: " & oDatabase.Name, 0)
+                WriteReport("Optimising components to search under database: " & oDatabase.Name, enumReportErrorType.Info)
 
                 'Specify the name of the database to search. 
                 vDMSString.Add(oDatabase.Name)
 
                 'Instantiate the FolderSearchParameters object. 
                 oFolderParams = pDMS.CreateFolderSearchParameters()
-                WriteReport("Optimising the Folder search parameters to search under database: " & oDatabase.Name, 0)
+                WriteReport("Optimising the Folder search parameters to search under database: " & oDatabase.Name, enumReportErrorType.Info)
 
                 'Instantiate a ProfileSearchParameters object. 
                 vProfParams = pDMS.CreateProfileSearchParameters()
-                WriteReport("Optimising the Profile search parameters to search under database: " & oDatabase.Name, 0)
+                WriteReport("Optimising the Profile search parameters to search under database: " & oDatabase.Name, enumReportErrorType.Info)
 
                 'Instantiate a WorkspaceSearchParameters object. 
                 vWorkspaceParams = pDMS.CreateWorkspaceSearchParameters()
-                WriteReport("Optimising the Workspace search parameters to search under database: " & oDatabase.Name, 0)
+                WriteReport("Optimising the Workspace search parameters to search under database: " & oDatabase.Name, enumReportErrorType.Info)
 
-                WriteReport("Components optimised ...processing", 0)
+                WriteReport("Components optimised ...processing", enumReportErrorType.Info)
 
                 'Specify the attributes and their desired values. 
-                WriteReport("Searching for the Workspace: " & oFileProfile.DocWorkspace & " using Unique Custom1 value: " & oFileProfile.DocCustom1, 0)
+                WriteReport("Searching for the Workspace: " & oFileProfile.DocWorkspace & " using Unique Custom1 value: " & oFileProfile.DocCustom1, enumReportErrorType.Info)
 
-                WriteReport("Adding " & oFileProfile.DocCustom1 & " to profile parameters", 0)
+                WriteReport("Adding " & oFileProfile.DocCustom1 & " to profile parameters", enumReportErrorType.Info)
                 vProfParams.Add(imProfileAttributeID.imProfileCustom1, oFileProfile.DocCustom1)
 
-                WriteReport("Adding " & oFileProfile.DocWorkspace & " to profile parameters", 0)
+                WriteReport("Adding " & oFileProfile.DocWorkspace & " to profile parameters", enumReportErrorType.Info)
                 vWorkspaceParams.Add(imFolderAttributeID.imFolderName, """" & oFileProfile.DocWorkspace & """")
 
                 'PB-78
 
                 ' Execute search- This search uses Custom 1 (Archive ID) to identify the workspace desenation,
                 ' this is the most secure value to identify the destination name as it is Unique
-                WriteReport("Execute LEVEL 1 search  ...", 0)
+                WriteReport("Execute LEVEL 1 search  ...", enumReportErrorType.Info)
 
                 Try
                     oWorkspaces = oDatabase.SearchWorkspaces(vProfParams, vWorkspaceParams)
@@ -1252,7 +1252,7 @@ FileDocToFolder:
 
                 'if we do not fined the workspace with the above then try to refine a little
                 If oWorkspaces.Empty = True Then
-                    WriteReport("LEVEL 1 search failed ... Try LEVEL 2 search ...", 0)
+                    WriteReport("LEVEL 1 search failed ... Try LEVEL 2 search ...", enumReportErrorType.Info)
 
                     'clear out the profile search
                     vWorkspaceParams.Clear()
@@ -1269,8 +1269,8 @@ FileDocToFolder:
 
                     If oWorkspaces.Empty = True Then
 
-                        WriteReport("LEVEL 2 search failed ... Try LEVEL 3 search ...", 0)
-                        WriteReport("Optimising Level 3 parameters ...", 0)
+                        WriteReport("LEVEL 2 search failed ... Try LEVEL 3 search ...", enumReportErrorType.Info)
+                        WriteReport("Optimising Level 3 parameters ...", enumReportErrorType.Info)
 
                         'clear out all the previous definitions.
                         vWorkspaceParams.Clear()
@@ -1279,10 +1279,10 @@ FileDocToFolder:
 
                         '''''''''''''''''''''''''
                         'Specify the attributes and their desired values. 
-                        WriteReport("Adding " & oFileProfile.DocCustom2 & " to profile parameters", 0)
+                        WriteReport("Adding " & oFileProfile.DocCustom2 & " to profile parameters", enumReportErrorType.Info)
                         vProfParams.Add(imProfileAttributeID.imProfileCustom2, oFileProfile.DocCustom2)
 
-                        WriteReport("Adding " & oFileProfile.DocCustom3 & " to profile parameters", 0)
+                        WriteReport("Adding " & oFileProfile.DocCustom3 & " to profile parameters", enumReportErrorType.Info)
                         vProfParams.Add(imProfileAttributeID.imProfileCustom3, oFileProfile.DocCustom3)
 
                         ' Execute search
@@ -1294,14 +1294,14 @@ FileDocToFolder:
                     End If
 
                     If oWorkspaces.Empty = True Then
-                        WriteReport("LEVEL 3 search failed ... Try LEVEL 4 search ...", 0)
-                        WriteReport("Optimising Level 4 parameters ...", 0)
+                        WriteReport("LEVEL 3 search failed ... Try LEVEL 4 search ...", enumReportErrorType.Info)
+                        WriteReport("Optimising Level 4 parameters ...", enumReportErrorType.Info)
                         'clear out all the previous definitions.
                         vWorkspaceParams.Clear()
                         vProfParams.Clear()
 
                         'add further search parameters
-                        WriteReport("Adding " & oFileProfile.DocCustom1 & " to profile parameters", 0)
+                        WriteReport("Adding " & oFileProfile.DocCustom1 & " to profile parameters", enumReportErrorType.Info)
                         vProfParams.Add(imProfileAttributeID.imProfileCustom1, oFileProfile.DocCustom1)
 
                         ' Execute search
@@ -1317,33 +1317,33 @@ FileDocToFolder:
 
                 If oWorkspaces.Empty = True Then
                     If Not oFileProfile.DocCheckinAll = "cchnovalue" Then
-                        WriteReport("The Workspace defined does not exist - Proceed to 'File into All Workspace' instead", 0)
+                        WriteReport("The Workspace defined does not exist - Proceed to 'File into All Workspace' instead", enumReportErrorType.Info)
                         bFolderNotInUse = True
                         GoTo StartSubFolder
                     Else
                         'clear down and get out completely
-                        WriteReport("The Workspace defined does not exist - exiting routine - No instruction to 'File to All Workspace'", 0)
+                        WriteReport("The Workspace defined does not exist - exiting routine - No instruction to 'File to All Workspace'", enumReportErrorType.Info)
                         errorvalue = 202
                         startWSFLag = 0
                         Return -1
                     End If
                 End If
 
-                WriteReport(oWorkspaces.Count & " Workspace found ...", 0)
+                WriteReport(oWorkspaces.Count & " Workspace found ...", enumReportErrorType.Info)
 
                 'If more than one workspace identified then we need to apply further tests
                 If oWorkspaces.Count > 1 Then
-                    WriteReport("More than 1 workspace found, executing LEVEL 3 search ...", 0)
-                    WriteReport("Optimising Level 3 parameters ...", 0)
+                    WriteReport("More than 1 workspace found, executing LEVEL 3 search ...", enumReportErrorType.Info)
+                    WriteReport("Optimising Level 3 parameters ...", enumReportErrorType.Info)
 
                     'clear out all the previous definitions.
                     vWorkspaceParams.Clear()
 
                     'Specify the attributes and their desired values. 
-                    WriteReport("Adding " & oFileProfile.DocCustom2 & " to profile parameters", 0)
+                    WriteReport("Adding " & oFileProfile.DocCustom2 & " to profile parameters", enumReportErrorType.Info)
                     vProfParams.Add(imProfileAttributeID.imProfileCustom2, oFileProfile.DocCustom2)
 
-                    WriteReport("Adding " & oFileProfile.DocCustom3 & " to profile parameters", 0)
+                    WriteReport("Adding " & oFileProfile.DocCustom3 & " to profile parameters", enumReportErrorType.Info)
                     vProfParams.Add(imProfileAttributeID.imProfileCustom3, oFileProfile.DocCustom3)
 
                     ' Execute search
@@ -1357,17 +1357,17 @@ FileDocToFolder:
 
                 If oWorkspaces.Empty = True Then
                     If Not oFileProfile.DocCheckinAll = "cchnovalue" Then
-                        WriteReport("Can not find specific Workspace to file the document - Proceed to 'File into All Workspace' instead", 0)
+                        WriteReport("Can not find specific Workspace to file the document - Proceed to 'File into All Workspace' instead", enumReportErrorType.Info)
                     Else
                         'clear down and get out completely
-                        WriteReport("Can not find specific Workspace to file the document - exiting routine - No instruction to 'File to All Workspace'", 0)
+                        WriteReport("Can not find specific Workspace to file the document - exiting routine - No instruction to 'File to All Workspace'", enumReportErrorType.Info)
                         errorvalue = 202
                         startWSFLag = 0
                         Return -1
                     End If
                 End If
 
-                WriteReport(("Workspace " & oWorkspaces.ItemByIndex(oWorkspaces.Count).Name & " found - locating " & oFileProfile.DocFolder & " folder"), 0)
+                WriteReport(("Workspace " & oWorkspaces.ItemByIndex(oWorkspaces.Count).Name & " found - locating " & oFileProfile.DocFolder & " folder"), enumReportErrorType.Info)
                 startWSFLag = 1
 
                 ' Define folder related information
@@ -1385,7 +1385,7 @@ StartSubFolder:
 
                     For X = 1 To oWorkspaces.Count
 
-                        WriteReport("Execute folder search ...", 0)
+                        WriteReport("Execute folder search ...", enumReportErrorType.Info)
 
                         'start searching the sub folder from the root of the workspace
                         oSubFolders = oWorkspaces.ItemByIndex(X).SubFolders
@@ -1397,10 +1397,10 @@ StartSubFolder:
 
                         'PB-100
                         If UBound(vThisFolder) > 1 Then
-                            WriteReport("Searching for more than one folder ...", 0)
+                            WriteReport("Searching for more than one folder ...", enumReportErrorType.Info)
                             For Y = 1 To UBound(vThisFolder)
                                 If oSubFolders.Count > 1 Then
-                                    WriteReport("Find folder in the stack ... " & vThisFolder(Y), 0)
+                                    WriteReport("Find folder in the stack ... " & vThisFolder(Y), enumReportErrorType.Info)
 
                                     'PB-100
                                     ' Call the new function to find the target workspace by searching through the folder in the workspace.
@@ -1409,15 +1409,15 @@ StartSubFolder:
                                     oThisFolder = FindFolder(oSubFolders, vThisFolder(Y))
 
                                     If Not oThisFolder Is Nothing Then
-                                        WriteReport("More than one folder found in " & vThisFolder(Y) & "; searching subfolder for mathing folder ...", 0)
+                                        WriteReport("More than one folder found in " & vThisFolder(Y) & "; searching subfolder for mathing folder ...", enumReportErrorType.Info)
                                         oSubFolders = oThisFolder
 
                                     Else
-                                        WriteReport("Folder " & vThisFolder(Y) & " ...found - matching identity of the folder", 0)
+                                        WriteReport("Folder " & vThisFolder(Y) & " ...found - matching identity of the folder", enumReportErrorType.Info)
                                         'searching for identic folder because from the stack we cannot get one.
                                         If oSubFolders.ItemByIndex(oSubFolders.Count).Name = vThisFolder(Y) Then
                                             oDocumentFolder = oSubFolders.ItemByIndex(oSubFolders.Count)
-                                            WriteReport("Folder " & oDocumentFolder.Name & " ...match", 0)
+                                            WriteReport("Folder " & oDocumentFolder.Name & " ...match", enumReportErrorType.Info)
                                         End If
 
                                     End If
@@ -1425,14 +1425,14 @@ StartSubFolder:
                                 Else
                                     'PB-134
                                     If oSubFolders.Count < UBound(vThisFolder) Then
-                                        WriteReport("The destination folder count not the same with source folder ... cannot continue", 0)
+                                        WriteReport("The destination folder count not the same with source folder ... cannot continue", enumReportErrorType.Info)
                                         Exit For
                                     End If
 
-                                    WriteReport("Searching and matching the folder " & vThisFolder(Y), 0)
+                                    WriteReport("Searching and matching the folder " & vThisFolder(Y), enumReportErrorType.Info)
                                     If oSubFolders.ItemByIndex(oSubFolders.Count).Name = vThisFolder(Y) Then
                                         oDocumentFolder = oSubFolders.ItemByIndex(oSubFolders.Count)
-                                        WriteReport("Folder " & oDocumentFolder.Name & " ...match", 0)
+                                        WriteReport("Folder " & oDocumentFolder.Name & " ...match", enumReportErrorType.Info)
                                     Else
                                         Exit For
                                     End If
@@ -1440,15 +1440,15 @@ StartSubFolder:
                                 End If
                             Next
                         Else
-                            WriteReport("Searching for folder " & oFileProfile.DocFolder & " ...", 0)
+                            WriteReport("Searching for folder " & oFileProfile.DocFolder & " ...", enumReportErrorType.Info)
                             If oSubFolders.Count > 0 Then
 
                                 'go through folders to find the one we are interested in.
                                 For Y = 1 To oSubFolders.Count
-                                    WriteReport("Processing folder " & oSubFolders.ItemByIndex(Y).Name, 0)
+                                    WriteReport("Processing folder " & oSubFolders.ItemByIndex(Y).Name, enumReportErrorType.Info)
                                     If oSubFolders.ItemByIndex(Y).Name = oFileProfile.DocFolder Then
                                         oDocumentFolder = oSubFolders.ItemByIndex(Y)
-                                        WriteReport("Folder " & oDocumentFolder.Name & " ...found", 0)
+                                        WriteReport("Folder " & oDocumentFolder.Name & " ...found", enumReportErrorType.Info)
                                         'we have found the folder that we want, so get out
                                         Exit For
                                     End If
@@ -1464,13 +1464,13 @@ StartSubFolder:
                 If oDocumentFolder Is Nothing Then
                     'PB-73
                     If Not oFileProfile.DocCheckinAll = "cchnovalue" Then
-                        WriteReport("Destination folder does not exist - Proceed to 'File into All Workspace' instead", 0)
+                        WriteReport("Destination folder does not exist - Proceed to 'File into All Workspace' instead", enumReportErrorType.Info)
                         bFolderNotInUse = True
 
                         'File in was we resolved the workspace
                     Else
                         'clear down and get out completely
-                        WriteReport("Destination folder does not exist - exiting routine - No instruction to 'File to All Workspace'", 0)
+                        WriteReport("Destination folder does not exist - exiting routine - No instruction to 'File to All Workspace'", enumReportErrorType.Info)
                         errorvalue = 205
                         Return -1
                         'No folder defined - error
@@ -1489,7 +1489,7 @@ StartAllFolder:
 
             'Set the attributes of the document - into which to checkin your Word document
             'check that this filed is in fact used
-            WriteReport("Set attribute docname: " & oFileProfile.DocName, 0)
+            WriteReport("Set attribute docname: " & oFileProfile.DocName, enumReportErrorType.Info)
 
             'PB-120
             Try
@@ -1500,14 +1500,14 @@ StartAllFolder:
                     oDocument.SetAttributeByID(imProfileAttributeID.imProfileDescription, oFileProfile.DocName)
                 Else
                     oDocument.SetAttributeByID(imProfileAttributeID.imProfileDescription, gdefaultname)
-                    WriteReport("Set attribute docname: " & oFileProfile.DocName, 0)
+                    WriteReport("Set attribute docname: " & oFileProfile.DocName, enumReportErrorType.Info)
                 End If
 
             Catch ex As Exception
-                WriteReport("Error in attribute docname: " & oFileProfile.DocName & vbNewLine & ex.Message, 0)
+                WriteReport("Error in attribute docname: " & oFileProfile.DocName & vbNewLine & ex.Message, enumReportErrorType.Info)
             End Try
 
-            WriteReport("Set attribute author: " & oFileProfile.DocAuthor, 0)
+            WriteReport("Set attribute author: " & oFileProfile.DocAuthor, enumReportErrorType.Info)
             If Not oFileProfile.DocAuthor = "cchnovalue" Then
                 'apply rule to the author field so it will fall back to the defualt profile if the user id is not available
 
@@ -1531,7 +1531,7 @@ StartAllFolder:
                 End Try
 
             End If
-            WriteReport("Set attribute operator: " & oFileProfile.DocOperator, 0)
+            WriteReport("Set attribute operator: " & oFileProfile.DocOperator, enumReportErrorType.Info)
             If Not oFileProfile.DocOperator = "cchnovalue" Then
 
                 'PB-60    
@@ -1546,7 +1546,7 @@ StartAllFolder:
                 Return -1
                 'default is manatory for this operation - so do not upload if it fails
             End If
-            WriteReport("Set attribute type: " & oFileProfile.DocType, 0)
+            WriteReport("Set attribute type: " & oFileProfile.DocType, enumReportErrorType.Info)
             If Not oFileProfile.DocType = "cchnovalue" Then
                 'PB-60   
                 Try
@@ -1560,7 +1560,7 @@ StartAllFolder:
                 Return -1
             End If
 
-            WriteReport("Set attribute class: " & oFileProfile.DocClass, 0)
+            WriteReport("Set attribute class: " & oFileProfile.DocClass, enumReportErrorType.Info)
             If Not oFileProfile.DocClass = "cchnovalue" Then
                 'apply the default here of the client id is not found
                 'PB-60 PB-142  
@@ -1579,7 +1579,7 @@ StartAllFolder:
 
             '20070309 - if all else fails, this one has to be used to provide some sort of security.
             '	20070907 - -1 security does not work, so overriding the value defined in pb file
-            WriteReport("Set attribute security: " & oFileProfile.DocDefaultSecurity, 0)
+            WriteReport("Set attribute security: " & oFileProfile.DocDefaultSecurity, enumReportErrorType.Info)
             If Not oFileProfile.DocDefaultSecurity = "cchnovalue" Then
 
                 'attempt to fall back to the default only if it is not a generic identifier and the value is >-1
@@ -1596,7 +1596,7 @@ StartAllFolder:
             End If
 
 
-            WriteReport("Set attribute location: " & oFileProfile.DocFolder, 0)
+            WriteReport("Set attribute location: " & oFileProfile.DocFolder, enumReportErrorType.Info)
             If Not oFileProfile.DocFolder = "cchnovalue" Then
                 'PB-143
                 Try
@@ -1606,7 +1606,7 @@ StartAllFolder:
                 End Try
             End If
 
-            WriteReport("Set attribute subclass: " & oFileProfile.DocSubClass, 0)
+            WriteReport("Set attribute subclass: " & oFileProfile.DocSubClass, enumReportErrorType.Info)
             If Not oFileProfile.DocSubClass = "cchnovalue" Then
                 'PB-144
                 Try
@@ -1616,7 +1616,7 @@ StartAllFolder:
                 End Try
             End If
 
-            WriteReport("Set attribute custom1: " & oFileProfile.DocCustom1, 0)
+            WriteReport("Set attribute custom1: " & oFileProfile.DocCustom1, enumReportErrorType.Info)
             'test the class codes always and try to fall back to generic codes
             If Not oFileProfile.DocCustom1 = "cchnovalue" Then
                 'PB-57 PB-142
@@ -1643,7 +1643,7 @@ StartAllFolder:
                 Return -1
             End If
 
-            WriteReport("Set attribute custom2: " & oFileProfile.DocCustom2, 0)
+            WriteReport("Set attribute custom2: " & oFileProfile.DocCustom2, enumReportErrorType.Info)
             If Not oFileProfile.DocCustom2 = "cchnovalue" Then
                 oAttribs = oDatabase.SearchCustomAttributes(oFileProfile.DocCustom2, imProfileAttributeID.imProfileCustom2, imSearchAttributeType.imSearchID, imSearchEnabledDisabled.imSearchEnabledOnly, True)
                 If oAttribs.Count > 0 Then
@@ -1655,7 +1655,7 @@ StartAllFolder:
                 End If
             End If
 
-            WriteReport("Set attribute custom3: " & oFileProfile.DocCustom3, 0)
+            WriteReport("Set attribute custom3: " & oFileProfile.DocCustom3, enumReportErrorType.Info)
             If Not oFileProfile.DocCustom3 = "cchnovalue" Then
                 oAttribs = oDatabase.SearchCustomAttributes(oFileProfile.DocCustom3, imProfileAttributeID.imProfileCustom3, imSearchAttributeType.imSearchID, imSearchEnabledDisabled.imSearchEnabledOnly, True)
                 'used where mandotory
@@ -1668,7 +1668,7 @@ StartAllFolder:
                 End If
             End If
 
-            WriteReport("Set attribute custom4: " & oFileProfile.DocCustom4, 0)
+            WriteReport("Set attribute custom4: " & oFileProfile.DocCustom4, enumReportErrorType.Info)
             If Not oFileProfile.DocCustom4 = "cchnovalue" Then
                 oAttribs = oDatabase.SearchCustomAttributes(oFileProfile.DocCustom4, imProfileAttributeID.imProfileCustom4, imSearchAttributeType.imSearchID, imSearchEnabledDisabled.imSearchEnabledOnly, True)
                 'used where mandotory
@@ -1681,7 +1681,7 @@ StartAllFolder:
                 End If
             End If
 
-            WriteReport("Set attribute custom5: " & oFileProfile.DocCustom5, 0)
+            WriteReport("Set attribute custom5: " & oFileProfile.DocCustom5, enumReportErrorType.Info)
             If Not oFileProfile.DocCustom5 = "cchnovalue" Then
                 oAttribs = oDatabase.SearchCustomAttributes(oFileProfile.DocCustom5, imProfileAttributeID.imProfileCustom5, imSearchAttributeType.imSearchID, imSearchEnabledDisabled.imSearchEnabledOnly, True)
                 'used where mandotory
@@ -1694,7 +1694,7 @@ StartAllFolder:
                 End If
             End If
 
-            WriteReport("Set attribute custom6: " & oFileProfile.DocCustom6, 0)
+            WriteReport("Set attribute custom6: " & oFileProfile.DocCustom6, enumReportErrorType.Info)
             If Not oFileProfile.DocCustom6 = "cchnovalue" Then
                 oAttribs = oDatabase.SearchCustomAttributes(oFileProfile.DocCustom6, imProfileAttributeID.imProfileCustom6, imSearchAttributeType.imSearchID, imSearchEnabledDisabled.imSearchEnabledOnly, True)
                 'used where mandotory
@@ -1707,7 +1707,7 @@ StartAllFolder:
                 End If
             End If
 
-            WriteReport("Set attribute custom7: " & oFileProfile.DocCustom7, 0)
+            WriteReport("Set attribute custom7: " & oFileProfile.DocCustom7, enumReportErrorType.Info)
             If Not oFileProfile.DocCustom7 = "cchnovalue" Then
                 oAttribs = oDatabase.SearchCustomAttributes(oFileProfile.DocCustom7, imProfileAttributeID.imProfileCustom7, imSearchAttributeType.imSearchID, imSearchEnabledDisabled.imSearchEnabledOnly, True)
                 'used where mandotory
@@ -1720,7 +1720,7 @@ StartAllFolder:
                 End If
             End If
 
-            WriteReport("Set attribute custom8: " & oFileProfile.DocCustom8, 0)
+            WriteReport("Set attribute custom8: " & oFileProfile.DocCustom8, enumReportErrorType.Info)
             If Not oFileProfile.DocCustom8 = "cchnovalue" Then
                 oAttribs = oDatabase.SearchCustomAttributes(oFileProfile.DocCustom8, imProfileAttributeID.imProfileCustom8, imSearchAttributeType.imSearchID, imSearchEnabledDisabled.imSearchEnabledOnly, True)
                 'used where mandotory
@@ -1733,7 +1733,7 @@ StartAllFolder:
                 End If
             End If
 
-            WriteReport("Set attribute custom9: " & oFileProfile.DocCustom9, 0)
+            WriteReport("Set attribute custom9: " & oFileProfile.DocCustom9, enumReportErrorType.Info)
             If Not oFileProfile.DocCustom9 = "cchnovalue" Then
                 oAttribs = oDatabase.SearchCustomAttributes(oFileProfile.DocCustom9, imProfileAttributeID.imProfileCustom9, imSearchAttributeType.imSearchID, imSearchEnabledDisabled.imSearchEnabledOnly, True)
                 'used where mandotory
@@ -1746,7 +1746,7 @@ StartAllFolder:
                 End If
             End If
 
-            WriteReport("Set attribute custom10: " & oFileProfile.DocCustom10, 0)
+            WriteReport("Set attribute custom10: " & oFileProfile.DocCustom10, enumReportErrorType.Info)
             If Not oFileProfile.DocCustom10 = "cchnovalue" Then
                 oAttribs = oDatabase.SearchCustomAttributes(oFileProfile.DocCustom10, imProfileAttributeID.imProfileCustom10, imSearchAttributeType.imSearchID, imSearchEnabledDisabled.imSearchEnabledOnly, True)
                 'used where mandotory
@@ -1759,7 +1759,7 @@ StartAllFolder:
                 End If
             End If
 
-            WriteReport("Set attribute custom11: " & oFileProfile.DocCustom11, 0)
+            WriteReport("Set attribute custom11: " & oFileProfile.DocCustom11, enumReportErrorType.Info)
             If Not oFileProfile.DocCustom11 = "cchnovalue" Then
                 oAttribs = oDatabase.SearchCustomAttributes(oFileProfile.DocCustom11, imProfileAttributeID.imProfileCustom11, imSearchAttributeType.imSearchID, imSearchEnabledDisabled.imSearchEnabledOnly, True)
                 'used where mandotory
@@ -1772,7 +1772,7 @@ StartAllFolder:
                 End If
             End If
 
-            WriteReport("Set attribute custom12: " & oFileProfile.DocCustom12, 0)
+            WriteReport("Set attribute custom12: " & oFileProfile.DocCustom12, enumReportErrorType.Info)
             If Not oFileProfile.DocCustom12 = "cchnovalue" Then
                 oAttribs = oDatabase.SearchCustomAttributes(oFileProfile.DocCustom12, imProfileAttributeID.imProfileCustom12, imSearchAttributeType.imSearchID, imSearchEnabledDisabled.imSearchEnabledOnly, True)
                 'used where mandotory
@@ -1785,30 +1785,30 @@ StartAllFolder:
                 End If
             End If
 
-            WriteReport("Set attribute custom13: " & oFileProfile.DocCustom13, 0)
+            WriteReport("Set attribute custom13: " & oFileProfile.DocCustom13, enumReportErrorType.Info)
             If Not oFileProfile.DocCustom13 = "cchnovalue" Then
                 oDocument.SetAttributeByID(imProfileAttributeID.imProfileCustom13, oFileProfile.DocCustom13)
             End If
-            WriteReport("Set attribute custom14: " & oFileProfile.DocCustom14, 0)
+            WriteReport("Set attribute custom14: " & oFileProfile.DocCustom14, enumReportErrorType.Info)
             If Not oFileProfile.DocCustom14 = "cchnovalue" Then
                 oDocument.SetAttributeByID(imProfileAttributeID.imProfileCustom14, oFileProfile.DocCustom14)
             End If
-            WriteReport("Set attribute custom15: " & oFileProfile.DocCustom15, 0)
+            WriteReport("Set attribute custom15: " & oFileProfile.DocCustom15, enumReportErrorType.Info)
             If Not oFileProfile.DocCustom15 = "cchnovalue" Then
                 oDocument.SetAttributeByID(imProfileAttributeID.imProfileCustom15, oFileProfile.DocCustom15)
             End If
-            WriteReport("Set attribute custom16: " & oFileProfile.DocCustom16, 0)
+            WriteReport("Set attribute custom16: " & oFileProfile.DocCustom16, enumReportErrorType.Info)
             If Not oFileProfile.DocCustom16 = "cchnovalue" Then
                 oDocument.SetAttributeByID(imProfileAttributeID.imProfileCustom16, oFileProfile.DocCustom16)
             End If
-            WriteReport("Set attribute custom17: " & oFileProfile.DocCustom17, 0)
+            WriteReport("Set attribute custom17: " & oFileProfile.DocCustom17, enumReportErrorType.Info)
             If Not oFileProfile.DocCustom17 = "cchnovalue" Then
                 If Not oFileProfile.DocCustom17 = 0 Then
                     oDocument.SetAttributeByID(imProfileAttributeID.imProfileCustom17, oFileProfile.DocCustom17)
                 End If
             End If
 
-            WriteReport("Set attribute custom18: " & oFileProfile.DocCustom18, 0)
+            WriteReport("Set attribute custom18: " & oFileProfile.DocCustom18, enumReportErrorType.Info)
             If Not oFileProfile.DocCustom18 = "cchnovalue" Then
                 If Not oFileProfile.DocCustom18 = 0 Then
                     oDocument.SetAttributeByID(imProfileAttributeID.imProfileCustom18, oFileProfile.DocCustom18)
@@ -1816,7 +1816,7 @@ StartAllFolder:
             End If
 
             'start having issue with custom19 and custom20
-            WriteReport("Set attribute custom19: " & oFileProfile.DocCustom19, 0)
+            WriteReport("Set attribute custom19: " & oFileProfile.DocCustom19, enumReportErrorType.Info)
             If Not oFileProfile.DocCustom19 = "cchnovalue" Then
                 If Not oFileProfile.DocCustom19 = 0 Then
                     oDocument.SetAttributeByID(imProfileAttributeID.imProfileCustom19, oFileProfile.DocCustom19)
@@ -1824,7 +1824,7 @@ StartAllFolder:
             End If
 
             'start having issue with custom19 and custom20
-            WriteReport("Set attribute custom20: " & oFileProfile.DocCustom20, 0)
+            WriteReport("Set attribute custom20: " & oFileProfile.DocCustom20, enumReportErrorType.Info)
             If Not oFileProfile.DocCustom20 = "cchnovalue" Then
                 If Not oFileProfile.DocCustom20 = 0 Then
                     oDocument.SetAttributeByID(imProfileAttributeID.imProfileCustom20, oFileProfile.DocCustom20)
@@ -1832,40 +1832,40 @@ StartAllFolder:
             End If
 
 
-            WriteReport("Set attribute custom21: " & oFileProfile.DocCustom21, 0)
+            WriteReport("Set attribute custom21: " & oFileProfile.DocCustom21, enumReportErrorType.Info)
             If Not oFileProfile.DocCustom21 = "cchnovalue" Then
                 oDocument.SetAttributeByID(imProfileAttributeID.imProfileCustom21, oFileProfile.DocCustom21)
             End If
-            WriteReport("Set attribute custom22: " & oFileProfile.DocCustom22, 0)
+            WriteReport("Set attribute custom22: " & oFileProfile.DocCustom22, enumReportErrorType.Info)
             If Not oFileProfile.DocCustom22 = "cchnovalue" Then
                 oDocument.SetAttributeByID(imProfileAttributeID.imProfileCustom22, oFileProfile.DocCustom22)
             End If
-            WriteReport("Set attribute custom23: " & oFileProfile.DocCustom23, 0)
+            WriteReport("Set attribute custom23: " & oFileProfile.DocCustom23, enumReportErrorType.Info)
             If Not oFileProfile.DocCustom23 = "cchnovalue" Then
                 oDocument.SetAttributeByID(imProfileAttributeID.imProfileCustom23, oFileProfile.DocCustom23)
             End If
-            WriteReport("Set attribute custom24: " & oFileProfile.DocCustom24, 0)
+            WriteReport("Set attribute custom24: " & oFileProfile.DocCustom24, enumReportErrorType.Info)
             If Not oFileProfile.DocCustom24 = "cchnovalue" Then
                 oDocument.SetAttributeByID(imProfileAttributeID.imProfileCustom24, oFileProfile.DocCustom24)
             End If
-            WriteReport("Set attribute custom25: " & oFileProfile.DocCustom25, 0)
+            WriteReport("Set attribute custom25: " & oFileProfile.DocCustom25, enumReportErrorType.Info)
             If Not oFileProfile.DocCustom25 = "cchnovalue" Then
                 oDocument.SetAttributeByID(imProfileAttributeID.imProfileCustom25, oFileProfile.DocCustom25)
             End If
-            WriteReport("Set attribute custom26: " & oFileProfile.DocCustom26, 0)
+            WriteReport("Set attribute custom26: " & oFileProfile.DocCustom26, enumReportErrorType.Info)
             If Not oFileProfile.DocCustom26 = "cchnovalue" Then
                 oDocument.SetAttributeByID(imProfileAttributeID.imProfileCustom26, oFileProfile.DocCustom26)
             End If
-            WriteReport("Set attribute custom27: " & oFileProfile.DocCustom27, 0)
+            WriteReport("Set attribute custom27: " & oFileProfile.DocCustom27, enumReportErrorType.Info)
             If Not oFileProfile.DocCustom27 = "cchnovalue" Then
                 oDocument.SetAttributeByID(imProfileAttributeID.imProfileCustom27, oFileProfile.DocCustom27)
             End If
-            WriteReport("Set attribute custom28: " & oFileProfile.DocCustom28, 0)
+            WriteReport("Set attribute custom28: " & oFileProfile.DocCustom28, enumReportErrorType.Info)
             If Not oFileProfile.DocCustom28 = "cchnovalue" Then
                 oDocument.SetAttributeByID(imProfileAttributeID.imProfileCustom28, oFileProfile.DocCustom28)
             End If
 
-            WriteReport("Set attribute custom29: " & oFileProfile.DocCustom29, 0)
+            WriteReport("Set attribute custom29: " & oFileProfile.DocCustom29, enumReportErrorType.Info)
             If Not oFileProfile.DocCustom29 = "cchnovalue" Then
                 oAttribs = oDatabase.SearchCustomAttributes(oFileProfile.DocCustom29, imProfileAttributeID.imProfileCustom29, imSearchAttributeType.imSearchID, imSearchEnabledDisabled.imSearchEnabledOnly, True)
                 'used where mandotory
@@ -1878,7 +1878,7 @@ StartAllFolder:
                 End If
             End If
 
-            WriteReport("Set attribute custom30: " & oFileProfile.DocCustom30, 0)
+            WriteReport("Set attribute custom30: " & oFileProfile.DocCustom30, enumReportErrorType.Info)
             If Not oFileProfile.DocCustom30 = "cchnovalue" Then
                 oAttribs = oDatabase.SearchCustomAttributes(oFileProfile.DocCustom30, imProfileAttributeID.imProfileCustom30, imSearchAttributeType.imSearchID, imSearchEnabledDisabled.imSearchEnabledOnly, True)
                 'used where mandotory
@@ -1901,7 +1901,7 @@ StartAllFolder:
             Try
 
 
-                WriteReport("Checkin Document " & oFileProfile.DocFilename & " ... ", 0)
+                WriteReport("Checkin Document " & oFileProfile.DocFilename & " ... ", enumReportErrorType.Info)
 
                 objCheckInOutResult = oDocument.CheckInEx(oFileProfile.DocFilename, imCheckinDisposition.imCheckinNewDocument, imCheckinOptions.imDontKeepCheckedOut, imHistEvent.imHistoryNew, sExecutingApp, "Paper Buster File Import", oFileProfile.DocFolder, objCheckInClone)
 
@@ -1915,10 +1915,10 @@ StartAllFolder:
 
                 ' If the checkin of the document succeeded, release the document's
                 ' global reference, and create a new global reference for the check-in clone
-                WriteReport("Document imported into interwoven successfully", 0)
+                WriteReport("Document imported into interwoven successfully", enumReportErrorType.Info)
 
                 ' Number and Version are read from the returned document, not from oDocument.
-                WriteReport("Document ID: " & objCheckInOutResult.Number & " - Document Name: " & oFileProfile.DocName & " - Version: " & objCheckInOutResult.Version, 0)
+                WriteReport("Document ID: " & objCheckInOutResult.Number & " - Document Name: " & oFileProfile.DocName & " - Version: " & objCheckInOutResult.Version, enumReportErrorType.Info)
 
 
                 GoTo FileDocToFolder
@@ -1940,13 +1940,13 @@ FileDocToFolder:
 
             'if using a workspare
             If bUseWorkspace And Not bFolderNotInUse Then
-                WriteReport("Linking document to folder", 0)
+                WriteReport("Linking document to folder", enumReportErrorType.Info)
                 Try
                     If Not oDocumentFolder Is Nothing Then
                         oDocuments = oDocumentFolder.Contents
                         oDocuments.AddDocumentReference(oDocument)
                     End If
-                    WriteReport("Linking document " & oFileProfile.DocName & " to folder " & oDocumentFolder.Name & " ... Done", 0)
+                    WriteReport("Linking document " & oFileProfile.DocName & " to folder " & oDocumentFolder.Name & " ... Done", enumReportErrorType.Info)
                 Catch ex As Exception
                     WriteReport("Linking document " & oFileProfile.DocName & " to folder " & oDocumentFolder.Name & " ... error", -1)
                 End Try
@@ -1986,9 +1986,9 @@ FileDocToFolder:
             End If
 
 
-            WriteReport(sErrorFileImport, 0) 'write the current status to file 
+            WriteReport(sErrorFileImport, enumReportErrorType.Info) 'write the current status to file 
 
-            WriteReport("Exiting import routine ....", 0)
+            WriteReport("Exiting import routine ....", enumReportErrorType.Info)
 
             metadataarray = Nothing
             oFileProfile = Nothing
@@ -2024,14 +2024,14 @@ FileDocToFolder:
             'show the directory that we want to check
             origDir = CheckDirectory(gregdir)
 
-            WriteReport("Directory to search: " & origDir, 0)
+            WriteReport("Directory to search: " & origDir, enumReportErrorType.Info)
 
             'Set the first file in the directory tree
             GetMetadataFilesCount = Dir(origDir, FileAttribute.Directory)
 
             ' The Dir result only feeds this log line. The list itself is built from
             ' Directory.GetFiles.
-            WriteReport("First directory to search: " & GetMetadataFilesCount, 0)
+            WriteReport("First directory to search: " & GetMetadataFilesCount, enumReportErrorType.Info)
 
             'PB-13 - the bug was the VB6 function DIR performed the logic under varios fa(x) parameters.
 
@@ -2052,9 +2052,9 @@ FileDocToFolder:
                     ' UCase on both sides makes the match case-insensitive. FileInfo.Extension
                     ' includes the leading dot and only the last extension, so gextensiontype must
                     ' include its dot, and ".ext" matches "a.pdf.ext".
-                    WriteReport("PB file to process: " & vFileInfo.Name, 0)
-                    WriteReport("Extension of the file: " & UCase(vFileInfo.Extension), 0)
-                    WriteReport("Add " & vFileInfo.Name & " to the list", 0)
+                    WriteReport("PB file to process: " & vFileInfo.Name, enumReportErrorType.Info)
+                    WriteReport("Extension of the file: " & UCase(vFileInfo.Extension), enumReportErrorType.Info)
+                    WriteReport("Add " & vFileInfo.Name & " to the list", enumReportErrorType.Info)
 
                     ' Only the bare name is stored. ProcessMETADATAFiles adds the watch folder
                     ' path back.
@@ -2065,16 +2065,16 @@ FileDocToFolder:
 
             Next
 
-            WriteReport("Check number of files found... ", 0)
+            WriteReport("Check number of files found... ", enumReportErrorType.Info)
 
-            WriteReport("Number of files found: " & filearraycount.ToString, 0)
+            WriteReport("Number of files found: " & filearraycount.ToString, enumReportErrorType.Info)
 
             If filearraycount < 1 Then
-                WriteReport("No need to proceed - close off and go home", 0)
+                WriteReport("No need to proceed - close off and go home", enumReportErrorType.Info)
                 ' internalStatus 9 marks an empty watch folder, and the same code is used when the
                 ' scan itself throws.
                 internalStatus = 9
-                WriteReport("No files found - nothing to process - exiting", 0)
+                WriteReport("No files found - nothing to process - exiting", enumReportErrorType.Info)
             End If
 
         Catch ex As Exception
@@ -2103,7 +2103,7 @@ FileDocToFolder:
 
             vFileIndex = 0
 
-            WriteReport("Processing " & filearraycount & " " & UCase(Replace(gextensiontype, ".", "")) & " file ...", 0)
+            WriteReport("Processing " & filearraycount & " " & UCase(Replace(gextensiontype, ".", "")) & " file ...", enumReportErrorType.Info)
 
             'here we will run through each PBdat files 
             Do While vFileIndex < filearraycount
@@ -2112,11 +2112,11 @@ FileDocToFolder:
                 ' backup.
                 errorvalue = 200
 
-                WriteReport("Processing PB file number " & vFileIndex & " of " & filearraycount, 0)
+                WriteReport("Processing PB file number " & vFileIndex & " of " & filearraycount, enumReportErrorType.Info)
 
                 workingfile = filelist(vFileIndex)
 
-                WriteReport("Processing PB file: " & workingfile, 0)
+                WriteReport("Processing PB file: " & workingfile, enumReportErrorType.Info)
 
                 'work with a file in a specific package only as we need to know it's exact location.
                 'Open the file
@@ -2127,8 +2127,8 @@ FileDocToFolder:
                     objReader = New StreamReader(CheckDirectory(gregdir) & workingfile)
 
                 Catch ex As Exception
-                    WriteReport("Error opening " & gextensiontype & " file: " & gregdir & "\" & workingfile & " - Please check if the file is open or you have permission to modify the file", 0)
-                    WriteReport("Processing the next file ...", 0)
+                    WriteReport("Error opening " & gextensiontype & " file: " & gregdir & "\" & workingfile & " - Please check if the file is open or you have permission to modify the file", enumReportErrorType.Info)
+                    WriteReport("Processing the next file ...", enumReportErrorType.Info)
                     errorvalue = 210
                 End Try
 
@@ -2181,7 +2181,7 @@ FileDocToFolder:
                 End If
 
                 If errorvalue = 200 Then
-                    WriteReport("Checkin " & gextensiontype & " file " & gregdir & "\" & workingfile & " into interwoven ", 0)
+                    WriteReport("Checkin " & gextensiontype & " file " & gregdir & "\" & workingfile & " into interwoven ", enumReportErrorType.Info)
 
                     ' errorvalue, set during import, decides below whether the files are moved.
                     ' The Boolean result is not used.
@@ -2194,7 +2194,7 @@ FileDocToFolder:
                         ' Only files whose import left errorvalue at 200 are moved out. A file
                         ' rejected with 201, 202 or 205 stays in the watch folder for the next
                         ' run.
-                        WriteReport("saving backup file: " & workingfile & " to backup storage.s", 0)
+                        WriteReport("saving backup file: " & workingfile & " to backup storage.s", enumReportErrorType.Info)
                         BackupWorkingFiles(workingfile)
 
                     End If
@@ -2226,10 +2226,10 @@ FileDocToFolder:
             ' internalStatus to 5 and returns False.
             internalStatus = 0
 
-            WriteReport("Creating FileProfile for meta file: " & inWorkingFile, 0)
+            WriteReport("Creating FileProfile for meta file: " & inWorkingFile, enumReportErrorType.Info)
             oFileProfile = New FileProfileClass
 
-            WriteReport("Optimising custom field(s)...", 0)
+            WriteReport("Optimising custom field(s)...", enumReportErrorType.Info)
 
             'PB-13 - got to be from 1 and not from 2 - in VB array start from 0
             'PB-16 - taking care of the last value which should be array 41 .. the array variable must from 0->41. 0 - 41 gives us 42 metadata which should be correct.
@@ -2278,7 +2278,7 @@ FileDocToFolder:
             ' document be checked in when its workspace or folder cannot be found.
             oFileProfile.DocCheckinAll = metadataarray(41)          '41
 
-            WriteReport("Optimising custom field(s)... done", 0)
+            WriteReport("Optimising custom field(s)... done", enumReportErrorType.Info)
 
         Catch ex As Exception
             internalStatus = 5
@@ -2298,19 +2298,19 @@ FileDocToFolder:
 
             ' Builds the profile and checks it in. Returns False when either step leaves
             ' internalStatus non-zero.
-            WriteReport("Processing file " & inCurrentWorkFile & " into interwoven... done", 0)
+            WriteReport("Processing file " & inCurrentWorkFile & " into interwoven... done", enumReportErrorType.Info)
 
             internalStatus = 0
 
-            WriteReport("Validating METADATA...", 0)
+            WriteReport("Validating METADATA...", enumReportErrorType.Info)
 
             Call CreateFileProfile(inCurrentWorkFile)
 
             If internalStatus = 5 Then
-                WriteReport("Validating METADATA... failed", 0)
+                WriteReport("Validating METADATA... failed", enumReportErrorType.Info)
                 Return False
             Else
-                WriteReport("Validating METADATA... done", 0)
+                WriteReport("Validating METADATA... done", enumReportErrorType.Info)
             End If
 
             'PB-17
@@ -2354,7 +2354,7 @@ FileDocToFolder:
         Try
 
             errorvalue = 200
-            WriteReport("Validating " & inFileToBackup & "... ", 0)
+            WriteReport("Validating " & inFileToBackup & "... ", enumReportErrorType.Info)
 
             ' A missing metadata file sets errorvalue 208 and returns before anything is moved.
             If Not IO.File.Exists(CheckDirectory(gregdir) & inFileToBackup) Then
@@ -2386,7 +2386,7 @@ FileDocToFolder:
                 End Try
 
                 'PB-23
-                WriteReport("Backed up file " & CheckDirectory(gregdir) & inFileToBackup & " to " & CheckDirectory(gupdatevalue) & vTimestamp & "." & inFileToBackup, 0)
+                WriteReport("Backed up file " & CheckDirectory(gregdir) & inFileToBackup & " to " & CheckDirectory(gupdatevalue) & vTimestamp & "." & inFileToBackup, enumReportErrorType.Info)
             End If
 
             ' Replace removes every occurrence of the extension text in the name, not only a
@@ -2424,7 +2424,7 @@ FileDocToFolder:
                 End Try
 
                 'PB-23
-                WriteReport("Backed up file " & CheckDirectory(gregdir) & vDocumentFile & " to " & CheckDirectory(gpbbackup) & vTimestamp & "." & vDocumentFile, 0)
+                WriteReport("Backed up file " & CheckDirectory(gregdir) & vDocumentFile & " to " & CheckDirectory(gpbbackup) & vTimestamp & "." & vDocumentFile, enumReportErrorType.Info)
 
             End If
 
@@ -2459,7 +2459,7 @@ FileDocToFolder:
         Try
 
             errorvalue = 200
-            WriteReport("Validating " & inSourceFileToBackup & "... ", 0)
+            WriteReport("Validating " & inSourceFileToBackup & "... ", enumReportErrorType.Info)
 
             If Not IO.File.Exists(inSourceFileToBackup) Then
                 WriteReport("Validating " & inSourceFileToBackup & "... failed", -1)
@@ -2494,7 +2494,7 @@ FileDocToFolder:
                 End Try
 
 
-                WriteReport("Backed up file " & inSourceFileToBackup & " to " & CheckDirectory(inDestinationFolderToBackup) & vTimestamp & "." & vFileInfo.Name, 0)
+                WriteReport("Backed up file " & inSourceFileToBackup & " to " & CheckDirectory(inDestinationFolderToBackup) & vTimestamp & "." & vFileInfo.Name, enumReportErrorType.Info)
             End If
 
 

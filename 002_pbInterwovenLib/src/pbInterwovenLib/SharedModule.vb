@@ -235,18 +235,18 @@ Module SharedModule
                 If isfatalerror = False Then
                     'not set so can set prefix to Info
                     If Not IsNothing(aWriteStream) Then
-                        aWriteStream.WriteLine("Info - " & Now.ToString("dd MMM yyyy hh mm ss tt") & Chr(9) & ": " & inText)
+                        aWriteStream.WriteLine("Info - " & Now.ToString("dd MMM yyyy hh mm ss tt") & vbTab & ": " & inText)
                     End If
                 Else
                     'fatal error is set so set prefix to Error
                     If isfatalerror = True Then
                         'fatal error is set so set prefix to Error
                         If Not IsNothing(aWriteStream) Then
-                            aWriteStream.WriteLine("Error - " & Now.ToString("dd MMM yyyy hh mm ss tt") & Chr(9) & ": " & inText)
+                            aWriteStream.WriteLine("Error - " & Now.ToString("dd MMM yyyy hh mm ss tt") & vbTab & ": " & inText)
                         End If
                     Else
                         If Not IsNothing(aWriteStream) Then
-                            aWriteStream.WriteLine("Unknown - " & Now.ToString("dd MMM yyyy hh mm ss tt") & Chr(9) & ": " & inText)
+                            aWriteStream.WriteLine("Unknown - " & Now.ToString("dd MMM yyyy hh mm ss tt") & vbTab & ": " & inText)
                         End If
 
                     End If
@@ -328,14 +328,14 @@ Module SharedModule
     End Sub
     Friend Sub WriteImportStartLog()
 
-        WriteReport("*****************************************", 0)
-        WriteReport("Start of import transactions" & Chr(9), 0)
-        WriteReport("Initialisation Section", 0)
-        WriteReport("Extension type            - " & Chr(9) & gextensiontype, 0)
-        WriteReport("location of backup files  - " & gupdatevalue, 0)
-        WriteReport("location of " & gextensiontype & " files - " & gregdir, 0)
-        WriteReport("location of backup pb files - " & gpbbackup, 0)
-        WriteReport("******************************************", 0)
+        WriteReport("*****************************************", enumReportErrorType.Info)
+        WriteReport("Start of import transactions" & vbTab, enumReportErrorType.Info)
+        WriteReport("Initialisation Section", enumReportErrorType.Info)
+        WriteReport("Extension type            - " & vbTab & gextensiontype, enumReportErrorType.Info)
+        WriteReport("location of backup files  - " & gupdatevalue, enumReportErrorType.Info)
+        WriteReport("location of " & gextensiontype & " files - " & gregdir, enumReportErrorType.Info)
+        WriteReport("location of backup pb files - " & gpbbackup, enumReportErrorType.Info)
+        WriteReport("******************************************", enumReportErrorType.Info)
 
     End Sub
     Friend Function LoadConfiguration() As Boolean
