@@ -226,11 +226,11 @@ Partial Public Class ComClass
                 ResetErrorStatus()
                 WriteErrorLog("********************************************************************************", ERRORTYPE.ERRORS, LOGFILETYPES.IMPORTER)
             End If
-            Dim dEndTime As TimeSpan = Now.Subtract(dStartTime)
-            Dim dataElapsedTime As String = dEndTime.Hours & " hrs  " & dEndTime.Minutes & " min  " & dEndTime.Seconds & " sec  " & dEndTime.Milliseconds & " msec"
+            Dim tsElapsedTime As TimeSpan = Now.Subtract(dStartTime)
+            Dim sElapsedTime As String = tsElapsedTime.Hours & " hrs  " & tsElapsedTime.Minutes & " min  " & tsElapsedTime.Seconds & " sec  " & tsElapsedTime.Milliseconds & " msec"
             WriteLogFiles("Import routine finished - HAVE A GOOD DAY!", ERRORTYPE.LOG, LOGFILETYPES.IMPORTER)
             WriteLogFiles("********************************************************************************", ERRORTYPE.LOG, LOGFILETYPES.IMPORTER)
-            WriteLogFiles("Elapsed time " & vbTab & dataElapsedTime, ERRORTYPE.LOG, LOGFILETYPES.IMPORTER)
+            WriteLogFiles("Elapsed time " & vbTab & sElapsedTime, ERRORTYPE.LOG, LOGFILETYPES.IMPORTER)
             WriteLogFiles("Imported: " & _ELLERA_FILE_IMPORTED & vbTab & "Failed: " & _ELLERA_FILE_NOTIMPORTED, ERRORTYPE.LOG, LOGFILETYPES.IMPORTER)
             LockedLogFileAndShow()
             Try
@@ -269,9 +269,9 @@ Partial Public Class ComClass
     ''' </summary>
     ''' <remarks></remarks>
     Private Sub Abracadabra(ByVal inImportDocumentStatus As DOCUMENTSTATUS, Optional ByVal inSource As IMPORTSOURCE = IMPORTSOURCE.INBOUND)
-        Dim sFinancialYear As String = DatePart(DateInterval.Year, Now()) & "\" & Now.ToString("yyyyMMddHHmmss")
+        Dim sNewFileStoreFolder As String = DatePart(DateInterval.Year, Now()) & "\" & Now.ToString("yyyyMMddHHmmss")
         Dim bValue As Boolean = False
-        Dim iMaxReached As Boolean = False
+        Dim bMaxReached As Boolean = False
         Dim iLatestDocId As Integer = 0
         Dim fsID As Integer = 0 'default (root)
         Dim sbackupfolder As String = ""
@@ -299,16 +299,16 @@ Partial Public Class ComClass
                     WriteLogFiles("Configuring document count... ", ERRORTYPE.LOG, LOGFILETYPES.IMPORTER)
                     If _DM_CURRENT_FILES_COUNT > _DM__MAXIMUM_NUMBER_OF_FILES Then
                         'Max number of files reached, therefore we have to create new folder on the FS to put the files on
-                        _DM_LATEST_FS_FOLDER = sFinancialYear
-                        iMaxReached = True
+                        _DM_LATEST_FS_FOLDER = sNewFileStoreFolder
+                        bMaxReached = True
                     End If
 
-                    WriteLogFiles("Configuring document count... max reached: " & iMaxReached.ToString, ERRORTYPE.LOG, LOGFILETYPES.IMPORTER)
+                    WriteLogFiles("Configuring document count... max reached: " & bMaxReached.ToString, ERRORTYPE.LOG, LOGFILETYPES.IMPORTER)
 
                     'init transaction
                     If OpenConnectionForImport() Then
 
-                        If iMaxReached Then
+                        If bMaxReached Then
                             'if it has reached it needs to set the new path 
                             'otherwise nothing will happen with the FS
                             'and both will link to each other as well
@@ -316,15 +316,15 @@ Partial Public Class ComClass
                             bValue = SetDMConfigurationValue(fsID, "DM_LATEST_FS_FOLDER", _DM_LATEST_FS_FOLDER, "Save the name of the latest folder on the FS", 1)
                             WriteLogFiles("Optimising document count... reseting max count: " & bValue.ToString, ERRORTYPE.LOG, LOGFILETYPES.IMPORTER)
                             _DM_CURRENT_FILES_COUNT = 0
-                            iMaxReached = False
+                            bMaxReached = False
                         End If
                         WriteLogFiles("Optimising document count... add document count", ERRORTYPE.LOG, LOGFILETYPES.IMPORTER)
                         'if previous value is not reached, increase counter
-                        Dim iReturnValue As Integer = _DM_CURRENT_FILES_COUNT + 1
-                        bValue = SetDMConfigurationValue(fsID, "DM_CURRENT_FILES_COUNT", iReturnValue, "", 0)
-                        WriteLogFiles("Optimising document count... add document count " & bValue.ToString & ", current count: " & iReturnValue, ERRORTYPE.LOG, LOGFILETYPES.IMPORTER)
+                        Dim iNewFilesCount As Integer = _DM_CURRENT_FILES_COUNT + 1
+                        bValue = SetDMConfigurationValue(fsID, "DM_CURRENT_FILES_COUNT", iNewFilesCount, "", 0)
+                        WriteLogFiles("Optimising document count... add document count " & bValue.ToString & ", current count: " & iNewFilesCount, ERRORTYPE.LOG, LOGFILETYPES.IMPORTER)
                         If bValue Then
-                            _DM_CURRENT_FILES_COUNT = iReturnValue
+                            _DM_CURRENT_FILES_COUNT = iNewFilesCount
                         End If
                         'end of file number optimisation
 
@@ -515,13 +515,13 @@ Partial Public Class ComClass
     ''' <remarks></remarks>
     Private Function ProcessPBFiles(ByVal inPbFile As String) As Boolean
         Dim bValidFile As Boolean = False
-        Dim iLoc As Integer
+        Dim iValueLength As Integer
         Dim oFileInfo As System.IO.FileInfo
-        Dim sClientCode As String = ""
+        Dim sFieldValue As String = ""
         Dim sFilingCabinet As String = ""
-        Dim sDocsName As String = ""
+        Dim sFieldName As String = ""
         Dim sTemp As String
-        Dim sFileName As String = ""
+        Dim sLine As String = ""
         Dim sValue() As String
 
         Try
@@ -533,29 +533,29 @@ Partial Public Class ComClass
             If System.IO.File.Exists(inPbFile) Then
                 sValue = System.IO.File.ReadAllLines(inPbFile)
                 'check for new file 
-                For Each sFileName In sValue
-                    If sFileName = "" Then
+                For Each sLine In sValue
+                    If sLine = "" Then
                         Exit For
                     End If
                     'get current line, find the colon position 
-                    sDocsName = sFileName.Substring(0, 15)
-                    iLoc = sFileName.Length - (sDocsName.Length + 2) 'why do we have to do that?!!
-                    sClientCode = sFileName.Substring(17, iLoc).Trim ' well it will always be +2 higher than normal e.g :a, it will be 3 or +2
-                    sDocsName = sDocsName.Split(":"c)(0).TrimEnd
+                    sFieldName = sLine.Substring(0, 15)
+                    iValueLength = sLine.Length - (sFieldName.Length + 2) 'why do we have to do that?!!
+                    sFieldValue = sLine.Substring(17, iValueLength).Trim ' well it will always be +2 higher than normal e.g :a, it will be 3 or +2
+                    sFieldName = sFieldName.Split(":"c)(0).TrimEnd
 
-                    Select Case sDocsName
+                    Select Case sFieldName
                         Case "Docname"
-                            If sClientCode.Trim.Length <= 0 Then
+                            If sFieldValue.Trim.Length <= 0 Then
                                 _BPSERR = BPSERR.ERRDOCNAMEISMISSING
                                 _BPSERRSTRING = "Required field ''DocName'' is missing - Import will not importing this file - correct the problem and try again"
                                 bValidFile = False
                                 Exit For
                             Else
-                                _DM_FILENAME = sClientCode
+                                _DM_FILENAME = sFieldValue
                                 _DM_NEWFILENAME = GetUniqeFilename()
                             End If
                         Case "filename"
-                            If sClientCode.Trim.Length <= 0 Then
+                            If sFieldValue.Trim.Length <= 0 Then
                                 _BPSERR = BPSERR.ERRFILENAMEISMISSING
                                 _BPSERRSTRING = "Required field ''filename'' is missing - Import will not importing this file - correct the problem and try again"
                                 bValidFile = False
@@ -563,14 +563,14 @@ Partial Public Class ComClass
                             Else
                                 Try
                                     'new document require new version number
-                                    If System.IO.File.Exists(sClientCode) Then
-                                        oFileInfo = New System.IO.FileInfo(sClientCode)
+                                    If System.IO.File.Exists(sFieldValue) Then
+                                        oFileInfo = New System.IO.FileInfo(sFieldValue)
                                         _DM_NEWFILENAME &= oFileInfo.Extension
                                         _DM_DOCUMENTTYPEID = GetDocumentTypeIDFromFileExtension(Replace(oFileInfo.Extension, ".", ""))
                                         _DM_DOCUMENTDATCREATED = oFileInfo.CreationTime
                                         _ELLERA_BACKUPFILENAME = Date.Now.ToString("ddmmyyyyhhmmss") & "." & oFileInfo.Name
                                     Else
-                                        Throw New Exception("Problem processing file " & sClientCode)
+                                        Throw New Exception("Problem processing file " & sFieldValue)
                                     End If
                                 Catch ex As Exception
                                     _BPSERR = BPSERR.ERRFILENAMEISMISSING
@@ -580,14 +580,14 @@ Partial Public Class ComClass
                                 End Try
                             End If
                         Case "Custom1"
-                            If sClientCode.Trim.Length <= 0 Then
+                            If sFieldValue.Trim.Length <= 0 Then
                                 _BPSERR = BPSERR.ERRCLIENTCODEISMISSING
                                 _BPSERRSTRING = "Required field ''Custom1'' is missing - Import will not importing this file - correct the problem and try again"
                                 bValidFile = False
                                 Exit For
                             Else
                                 'now we can check client code ID
-                                sTemp = CheckClientCodeExists(sClientCode)
+                                sTemp = CheckClientCodeExists(sFieldValue)
                                 If sTemp <> "" Then
                                     'Client code allowed
                                     ' no type of validation on this 
@@ -599,7 +599,7 @@ Partial Public Class ComClass
                                     Exit For
                                 End If
                                 ' check client code file extension
-                                _DM_CONTACTID = GetContactIdByClientCode(sClientCode)
+                                _DM_CONTACTID = GetContactIdByClientCode(sFieldValue)
                                 If _DM_CONTACTID = 0 Then
                                     _BPSERR = BPSERR.ERRCLIENTIDISNOTEXISTS
                                     _BPSERRSTRING = "Contact ID from ClientCode (''Custom1'') does not exists - Import will not importing this file - correct the problem and try again"
@@ -608,15 +608,15 @@ Partial Public Class ComClass
                                 End If
                             End If
                         Case "Custom2"
-                            If sClientCode.Trim.Length <= 0 Then
+                            If sFieldValue.Trim.Length <= 0 Then
                                 _BPSERR = BPSERR.ERRFILINGCABINETISMISSING
                                 _BPSERRSTRING = "Required field ''Custom2'' is missing - Import will not importing this file - correct the problem and try again"
                                 bValidFile = False
                                 Exit For
                             Else
                                 'should we check the content here?
-                                If CheckFilingCabinetExists(sClientCode) Then
-                                    sFilingCabinet = sClientCode
+                                If CheckFilingCabinetExists(sFieldValue) Then
+                                    sFilingCabinet = sFieldValue
                                     WriteLogFiles("Importing to filing cabinet: " & sFilingCabinet, ERRORTYPE.LOG, LOGFILETYPES.IMPORTER)
                                 Else
                                     _BPSERR = BPSERR.ERRFILINGCABINETISNOTEXIST
@@ -624,7 +624,7 @@ Partial Public Class ComClass
                                     bValidFile = False
                                     Exit For
                                 End If
-                                _DM_FILINGCABINETID = GetFilingCabinetIDByName(sClientCode).ToString
+                                _DM_FILINGCABINETID = GetFilingCabinetIDByName(sFieldValue).ToString
                                 If _DM_FILINGCABINETID = "" Then
                                     _BPSERR = BPSERR.ERRFILINGCABINETIDISNOTEXISTS
                                     _BPSERRSTRING = "Filing Cabinet ID from (''Custom2'') does not exists - Import will not importing this file - correct the problem and try again"
@@ -635,21 +635,21 @@ Partial Public Class ComClass
 
                         Case "DocStatus"
                             If Not bCustomDocStatus Then
-                                If sClientCode <> "" Then
-                                    _ELLERA_DOCUMENTSTATUS = sClientCode.Trim
+                                If sFieldValue <> "" Then
+                                    _ELLERA_DOCUMENTSTATUS = sFieldValue.Trim
                                 Else
                                     _ELLERA_DOCUMENTSTATUS = DOCUMENTSTATUS.COMPLETE
                                 End If
                             End If
 
                         Case Else
-                            If sDocsName.Contains("Custom") Then
-                                sTemp = Replace(sDocsName, "Custom", "")
+                            If sFieldName.Contains("Custom") Then
+                                sTemp = Replace(sFieldName, "Custom", "")
 
                                 If sTemp > 2 Then
                                     'Ignore first two vars, because that Client-code and filingcabinet 
-                                    If sClientCode <> "" Then
-                                        sValue = sClientCode.Split("/"c, "\"c)
+                                    If sFieldValue <> "" Then
+                                        sValue = sFieldValue.Split("/"c, "\"c)
                                         If sValue.Count > 1 Then
                                             Select Case LCase(sValue(0))
                                                 Case "assignment"
@@ -659,7 +659,7 @@ Partial Public Class ComClass
                                                         'require storing in assignment link table aswell as document list assignment
                                                     Else
                                                         _BPSERR = BPSERR.ERRDOCUMENTASSIGNMENTMISSING
-                                                        _BPSERRSTRING = "There is a problem with Assignment Type on field" & sDocsName & " - Import will not importing this file - correct the problem and try again"
+                                                        _BPSERRSTRING = "There is a problem with Assignment Type on field" & sFieldName & " - Import will not importing this file - correct the problem and try again"
                                                         bValidFile = False
                                                         Exit For
                                                     End If
@@ -684,10 +684,10 @@ Partial Public Class ComClass
                                                     End If
                                                 Case Else
                                                     'Check if the cabinet has extra value of with this one?
-                                                    Dim sValueId As String = GetExtraValueId(sClientCode, _DM_FILINGCABINETID)
+                                                    Dim sValueId As String = GetExtraValueId(sFieldValue, _DM_FILINGCABINETID)
                                                     If sValueId = "" Then
                                                         _BPSERR = BPSERR.ERREXTRAFILINGCABINETNOTEXISTS
-                                                        _BPSERRSTRING = "There is a problem with Filing Cabinet extra field on field" & sDocsName & " - Run 'exec [DM_pGetFilingCabinetExtraFields] " & _DM_FILINGCABINETID & "' on DM server for more information - Import will not importing this file - correct the problem and try again"
+                                                        _BPSERRSTRING = "There is a problem with Filing Cabinet extra field on field" & sFieldName & " - Run 'exec [DM_pGetFilingCabinetExtraFields] " & _DM_FILINGCABINETID & "' on DM server for more information - Import will not importing this file - correct the problem and try again"
                                                         bValidFile = False
                                                         Exit For
                                                     Else
@@ -696,7 +696,7 @@ Partial Public Class ComClass
                                             End Select
                                         Else
                                             _BPSERR = BPSERR.ERREXTRAFILINGCABINETNOTEXISTS
-                                            _BPSERRSTRING = "There is a problem with Filing Cabinet extra field on field" & sDocsName & " - The Field missing a value - Import will not importing this file - correct the problem and try again"
+                                            _BPSERRSTRING = "There is a problem with Filing Cabinet extra field on field" & sFieldName & " - The Field missing a value - Import will not importing this file - correct the problem and try again"
                                             bValidFile = False
                                             Exit For
                                         End If
@@ -706,10 +706,10 @@ Partial Public Class ComClass
                             End If
 
                     End Select
-                    If sClientCode.Trim.Length <= 0 Then
-                        sClientCode = "bpsnovalue"
+                    If sFieldValue.Trim.Length <= 0 Then
+                        sFieldValue = "bpsnovalue"
                     End If
-                    _BPSPBFILESITEMSARRAY.Add(sClientCode)
+                    _BPSPBFILESITEMSARRAY.Add(sFieldValue)
                     bValidFile = True
                 Next
                 Return bValidFile
@@ -922,13 +922,13 @@ Partial Public Class ComClass
         Dim j As Integer
         Dim iLoop As Integer = 0
         Dim iLastposition As Integer = 0
-        Dim sLastBranch As String = ""
+        Dim sDateModified As String = ""
         Dim sConstructString As String = ""
         Dim sBackupfolder As String = ""
         Dim sLastString As String = ""
-        Dim sVersion As String = ""
+        Dim sServerFilePath As String = ""
         Dim iLoopBack As Integer = 0
-        Dim iClientCode As Integer = 0
+        Dim iMatchedFolders As Integer = 0
         Dim oArray() As System.Data.DataRow
         Dim oDs As DataSet
         Dim oTable As DataTable
@@ -938,13 +938,13 @@ Partial Public Class ComClass
         Dim iEndCount As Integer = 0
         'when false not delete when true delete
         Dim bTakeAction As Boolean = False
-        Dim sValidatedDirectory As String = ""
+        Dim sFileName As String = ""
         Dim iFileInFolder As Integer = 0
         Dim oAddFile As System.IO.FileInfo
         Dim oFileInfo As System.IO.FileInfo
         Dim oServerFileInfo As System.IO.FileInfo
-        Dim sTimeDiff As TimeSpan
-        Dim sResult As String
+        Dim tsElapsedTime As TimeSpan
+        Dim sElapsedTime As String
         Try
             iNumberOfFailedValidated = 0
             iNumberOfValidated = 0
@@ -1000,7 +1000,7 @@ Partial Public Class ComClass
 
                         ' Collecting data based on clientcode
                         oDs = GetDocumentForValidation(oFileInfo.Name.Replace(oFileInfo.Extension, ""), sConstructString)
-                        iClientCode = 0
+                        iMatchedFolders = 0
                         sNewFilepath = ""
                         sBackupfolder = ""
 
@@ -1021,13 +1021,13 @@ Partial Public Class ComClass
                                     sFilter = "FilingCabinetName = '" & oRoots(j).Replace("'", "''") & "'"
                                     oArray = oTable.Select(sFilter, sSort, DataViewRowState.CurrentRows)
                                     If oArray IsNot Nothing And oArray.Length <> 0 Then
-                                        iClientCode += 1
+                                        iMatchedFolders += 1
                                     Else
                                         oArray = Nothing
                                         sFilter = "value = '" & oRoots(j).Replace("'", "''") & "'"
                                         oArray = oTable.Select(sFilter, sSort, DataViewRowState.CurrentRows)
                                         If oArray IsNot Nothing And oArray.Length <> 0 Then
-                                            iClientCode += 1
+                                            iMatchedFolders += 1
                                         End If
                                     End If
                                 Catch ex As Exception
@@ -1037,27 +1037,27 @@ Partial Public Class ComClass
 
                             iNumberOfValidated += 1
 
-                            If iClientCode <> oRoots.Count - 2 Then
+                            If iMatchedFolders <> oRoots.Count - 2 Then
                                 'Does not have same profile, report mismatch
                                 WriteLogFiles("File " & oFileInfo.Name & " with profile " & sFilePath.Replace(inRootPath, "").Replace(oFileInfo.Name, "") & " cannot be found in Document Manager, Reason: profile NOT the same - validation skipped - FILE NOT REMOVED", ERRORTYPE.INFORMATION, LOGFILETYPES.VALIDATOR)
-                            ElseIf iClientCode = oRoots.Count - 2 Then
+                            ElseIf iMatchedFolders = oRoots.Count - 2 Then
                                 'Compare the file itselft
                                 sLastString = oTable.Rows(0).Item("DateCreated").ToString
-                                sLastBranch = oTable.Rows(0).Item("DateModified").ToString
-                                sVersion = oTable.Rows(0).Item("FilePath").ToString
-                                System.Console.WriteLine(sVersion)
-                                If IO.File.Exists(sVersion) Then
+                                sDateModified = oTable.Rows(0).Item("DateModified").ToString
+                                sServerFilePath = oTable.Rows(0).Item("FilePath").ToString
+                                System.Console.WriteLine(sServerFilePath)
+                                If IO.File.Exists(sServerFilePath) Then
                                     bTakeAction = True
-                                    oServerFileInfo = New System.IO.FileInfo(sVersion)
-                                    If sLastString <> "" Or sLastBranch <> "" Then
-                                        If oFileInfo.LastWriteTime.ToString("dd-MMM-yyyy hh:mm:ss tt") = sLastBranch And oFileInfo.CreationTimeUtc.ToString("dd/MMM/yyyy hh:mm:ss tt") = sLastString Then
+                                    oServerFileInfo = New System.IO.FileInfo(sServerFilePath)
+                                    If sLastString <> "" Or sDateModified <> "" Then
+                                        If oFileInfo.LastWriteTime.ToString("dd-MMM-yyyy hh:mm:ss tt") = sDateModified And oFileInfo.CreationTimeUtc.ToString("dd/MMM/yyyy hh:mm:ss tt") = sLastString Then
                                             ' file is the same
                                             bTakeAction = True
                                         Else
                                             bTakeAction = False
                                         End If
                                         'compare tne content
-                                        If CompareFiles(oFileInfo.FullName, sVersion) Then
+                                        If CompareFiles(oFileInfo.FullName, sServerFilePath) Then
                                             'the content is the same we can delete the file
                                             bTakeAction = True
                                         Else
@@ -1122,11 +1122,11 @@ Partial Public Class ComClass
                 For Each sFilePath In _aPBFilesList
                     'clean empty folder with the pb files
                     Try
-                        sValidatedDirectory = New System.IO.FileInfo(sFilePath).Name
+                        sFileName = New System.IO.FileInfo(sFilePath).Name
 
                         Dim oFFileInfo As System.IO.FileInfo = New System.IO.FileInfo(sFilePath)
                         sConstructString = oFFileInfo.DirectoryName
-                        sLastString = Replace(sFilePath, inRootPath, "").Replace(sValidatedDirectory, "")
+                        sLastString = Replace(sFilePath, inRootPath, "").Replace(sFileName, "")
                         oRoots = sLastString.Split("\"c, "/"c)
                         WriteLogFiles("Optimising directory..." & sConstructString, ERRORTYPE.LOG, LOGFILETYPES.VALIDATOR)
                         For iLoopBack = UBound(oRoots) - 1 To LBound(oRoots, 1) Step -1
@@ -1152,11 +1152,11 @@ Partial Public Class ComClass
                 WriteErrorLog("Exception thrown at: RunDMValidation" & vbNewLine & "Error code: " & _BPSERR.ToString & " - Message: " & _BPSERRSTRING & vbCrLf, ERRORTYPE.ERRORS, LOGFILETYPES.VALIDATOR)
                 ResetErrorStatus()
             End If
-            sTimeDiff = Now.Subtract(dStartTime)
-            sResult = sTimeDiff.Hours & " hrs  " & sTimeDiff.Minutes & " min  " & sTimeDiff.Seconds & " sec  " & sTimeDiff.Milliseconds & " msec"
+            tsElapsedTime = Now.Subtract(dStartTime)
+            sElapsedTime = tsElapsedTime.Hours & " hrs  " & tsElapsedTime.Minutes & " min  " & tsElapsedTime.Seconds & " sec  " & tsElapsedTime.Milliseconds & " msec"
             WriteLogFiles("Validation routine finished - HAVE A GOOD DAY!", ERRORTYPE.LOG, LOGFILETYPES.VALIDATOR)
             WriteLogFiles("********************************************************************************", ERRORTYPE.LOG, LOGFILETYPES.VALIDATOR)
-            WriteLogFiles("Elapsed time " & vbTab & sResult, ERRORTYPE.LOG, LOGFILETYPES.VALIDATOR)
+            WriteLogFiles("Elapsed time " & vbTab & sElapsedTime, ERRORTYPE.LOG, LOGFILETYPES.VALIDATOR)
             WriteLogFiles("validated: " & iNumberOfValidated & vbTab & " - Failed: " & iNumberOfFailedValidated, ERRORTYPE.LOG, LOGFILETYPES.VALIDATOR)
             LockedLogFileValidationAndShow()
         End Try
@@ -1219,7 +1219,7 @@ Partial Public Class ComClass
 
             If inDocumentPath <> "" And inDocumentDestinationPath <> "" Then
                 Dim olistItem As ListItem
-                Dim oFolderToAt As Microsoft.SharePoint.Client.Folder = Nothing
+                Dim oTargetFolder As Microsoft.SharePoint.Client.Folder = Nothing
                 Dim oSubFolder As FolderCollection = Nothing
                 Dim sFolderStringCollection() As String
                 Dim oFileToUpload As File = Nothing
@@ -1231,7 +1231,7 @@ Partial Public Class ComClass
                 Dim oWeb As Microsoft.SharePoint.Client.Web
                 Dim oFileInfo As System.IO.FileInfo = Nothing
                 Dim bMore As Boolean = True
-                Dim mi As Microsoft.SharePoint.Client.List
+                Dim oDocumentLibrary As Microsoft.SharePoint.Client.List
 
                 If ClientContxt Is Nothing Then
                     WriteLogFiles("Client Context is not initialized", ERRORTYPE.ERRORS, LOGFILETYPES.IMPORTER)
@@ -1273,7 +1273,7 @@ Partial Public Class ComClass
                                     'use stream
                                     Try
                                         Dim bStreamWorking As Boolean = True
-                                        Dim iStreamErrorCodes As Integer = 0
+                                        Dim iStreamFailures As Integer = 0
 
                                         ' Use ... Using to automate the dispose part of memory allocation for file stream
                                         WriteLogFiles("Uploading using SaveBinaryDirect .... please wait", ERRORTYPE.LOG, LOGFILETYPES.IMPORTER)
@@ -1281,25 +1281,25 @@ Partial Public Class ComClass
 
                                         Using oStreamFile As New System.IO.FileStream(inDocumentPath, IO.FileMode.Open)
                                             bStreamWorking = True
-                                            iStreamErrorCodes = 0
+                                            iStreamFailures = 0
                                             While bStreamWorking
                                                 Try
-                                                    mi = oWeb.Lists.GetByTitle(sCustomRootFolder)
-                                                    ClientContxt.Load(mi.RootFolder)
+                                                    oDocumentLibrary = oWeb.Lists.GetByTitle(sCustomRootFolder)
+                                                    ClientContxt.Load(oDocumentLibrary.RootFolder)
                                                     ClientContxt.ExecuteQuery()
-                                                    WriteLogFiles("Uploading file to: ... " & mi.RootFolder.ServerRelativeUrl & "/" & Replace(inDocumentPath, "\", "/") & "/" & oFileInfo.Name, ERRORTYPE.LOG, LOGFILETYPES.IMPORTER)
-                                                    If iStreamErrorCodes = 0 Then
-                                                        Dim oFileToC As New FileCreationInformation()
+                                                    WriteLogFiles("Uploading file to: ... " & oDocumentLibrary.RootFolder.ServerRelativeUrl & "/" & Replace(inDocumentPath, "\", "/") & "/" & oFileInfo.Name, ERRORTYPE.LOG, LOGFILETYPES.IMPORTER)
+                                                    If iStreamFailures = 0 Then
+                                                        Dim oStreamCreationInfo As New FileCreationInformation()
 
-                                                        oFileToC.ContentStream = oStreamFile
-                                                        oFileToC.Url = System.IO.Path.GetFileName(oFileInfo.Name)
-                                                        oFileToC.Overwrite = True
-                                                        WriteLogFiles("Uploading file " & oFileToC.Url & " ....", ERRORTYPE.LOG, LOGFILETYPES.IMPORTER)
-                                                        oFileToUpload = mi.RootFolder.Files.Add(oFileToC)
+                                                        oStreamCreationInfo.ContentStream = oStreamFile
+                                                        oStreamCreationInfo.Url = System.IO.Path.GetFileName(oFileInfo.Name)
+                                                        oStreamCreationInfo.Overwrite = True
+                                                        WriteLogFiles("Uploading file " & oStreamCreationInfo.Url & " ....", ERRORTYPE.LOG, LOGFILETYPES.IMPORTER)
+                                                        oFileToUpload = oDocumentLibrary.RootFolder.Files.Add(oStreamCreationInfo)
                                                         ClientContxt.Load(oFileToUpload)
                                                     End If
                                                     ClientContxt.ExecuteQuery()
-                                                    WriteLogFiles("Uploading file to: ... " & mi.RootFolder.ServerRelativeUrl & "/" & Replace(inDocumentPath, "\", "/") & "/" & oFileInfo.Name & " ... done", ERRORTYPE.LOG, LOGFILETYPES.IMPORTER)
+                                                    WriteLogFiles("Uploading file to: ... " & oDocumentLibrary.RootFolder.ServerRelativeUrl & "/" & Replace(inDocumentPath, "\", "/") & "/" & oFileInfo.Name & " ... done", ERRORTYPE.LOG, LOGFILETYPES.IMPORTER)
                                                     CloudMeWithChesee = "SP200"
                                                     bMore = False
                                                     bStreamWorking = False
@@ -1307,7 +1307,7 @@ Partial Public Class ComClass
                                                 Catch ex As Exception
                                                     WriteLogFiles("Upload failed ... error: " & ex.Message, -1, LOGFILETYPES.IMPORTER)
                                                     bStreamWorking = False
-                                                    iStreamErrorCodes = iStreamErrorCodes + 1
+                                                    iStreamFailures = iStreamFailures + 1
                                                 End Try
 
                                             End While
@@ -1324,11 +1324,11 @@ Partial Public Class ComClass
                                 Else
                                     'use buffer
                                     WriteLogFiles("Optimising document listing...", ERRORTYPE.LOG, LOGFILETYPES.IMPORTER)
-                                    mi = oWeb.Lists.GetByTitle(sCustomRootFolder)
-                                    ClientContxt.Load(mi.RootFolder)
+                                    oDocumentLibrary = oWeb.Lists.GetByTitle(sCustomRootFolder)
+                                    ClientContxt.Load(oDocumentLibrary.RootFolder)
                                     ClientContxt.ExecuteQuery()
                                     WriteLogFiles("Upload file to root directory...", ERRORTYPE.LOG, LOGFILETYPES.IMPORTER)
-                                    oFileToUpload = mi.RootFolder.Files.Add(fCreationInfo)
+                                    oFileToUpload = oDocumentLibrary.RootFolder.Files.Add(fCreationInfo)
                                     ClientContxt.Load(oFileToUpload)
                                     ClientContxt.ExecuteQuery()
                                     If oFileToUpload IsNot Nothing Then
@@ -1338,30 +1338,30 @@ Partial Public Class ComClass
                                     End If
                                 End If
                             Catch ex As ServerException
-                                Dim bSPClassFullException As Boolean = True
-                                Dim iSPClassFullExceptionCounter As Integer = 1
+                                Dim bNameTaken As Boolean = True
+                                Dim iCopyNumber As Integer = 1
                                 WriteLogFiles("Problem Upload file trying level 2...", ERRORTYPE.LOG, LOGFILETYPES.IMPORTER)
                                 If ex.ServerErrorCode = -2130575257 Then
-                                    While bSPClassFullException
+                                    While bNameTaken
                                         Try
                                             WriteLogFiles("Uploading file already exists, adding new copy using level 2...", ERRORTYPE.LOG, LOGFILETYPES.IMPORTER)
-                                            fCreationInfo.Url = oFileInfo.Name.Split("."c)(0) & "(" & iSPClassFullExceptionCounter & ")" & oFileInfo.Extension
+                                            fCreationInfo.Url = oFileInfo.Name.Split("."c)(0) & "(" & iCopyNumber & ")" & oFileInfo.Extension
                                             WriteLogFiles("Uploading file " & fCreationInfo.Url & " using level 2...", ERRORTYPE.LOG, LOGFILETYPES.IMPORTER)
-                                            oFileToUpload = mi.RootFolder.Files.Add(fCreationInfo)
+                                            oFileToUpload = oDocumentLibrary.RootFolder.Files.Add(fCreationInfo)
                                             ClientContxt.Load(oFileToUpload)
                                             ClientContxt.ExecuteQuery()
                                             If oFileToUpload IsNot Nothing Then
                                                 WriteLogFiles("Uploading file " & fCreationInfo.Url & " using level 2... success", ERRORTYPE.LOG, LOGFILETYPES.IMPORTER)
                                                 bMore = False
                                             End If
-                                            bSPClassFullException = False
+                                            bNameTaken = False
                                             CloudMeWithChesee = "SP200"
                                         Catch ex2 As Exception
                                             WriteLogFiles("Uploading file " & fCreationInfo.Url & " using level 2... failed", ERRORTYPE.ERRORS, LOGFILETYPES.IMPORTER)
                                             ' only a name that is taken as well is worth another try
-                                            bSPClassFullException = TypeOf ex2 Is ServerException AndAlso CType(ex2, ServerException).ServerErrorCode = -2130575257
-                                            iSPClassFullExceptionCounter += 1
-                                            If Not bSPClassFullException Then
+                                            bNameTaken = TypeOf ex2 Is ServerException AndAlso CType(ex2, ServerException).ServerErrorCode = -2130575257
+                                            iCopyNumber += 1
+                                            If Not bNameTaken Then
                                                 CloudMeWithChesee = ex2.Message
                                                 bMore = False
                                             End If
@@ -1388,61 +1388,61 @@ Partial Public Class ComClass
                         Try
                             CloudMeWithChesee = ""
                             Try
-                                mi = oWeb.Lists.GetByTitle(sCustomRootFolder)
-                                ClientContxt.Load(mi.RootFolder)
+                                oDocumentLibrary = oWeb.Lists.GetByTitle(sCustomRootFolder)
+                                ClientContxt.Load(oDocumentLibrary.RootFolder)
                                 ClientContxt.ExecuteQuery()
-                                oFolderToAt = ClientContxt.Web.GetFolderByServerRelativeUrl(sSPSiteId & mi.RootFolder.ServerRelativeUrl & Replace(inDocumentDestinationPath, "\", "/"))
-                                ClientContxt.Load(oFolderToAt)
+                                oTargetFolder = ClientContxt.Web.GetFolderByServerRelativeUrl(sSPSiteId & oDocumentLibrary.RootFolder.ServerRelativeUrl & Replace(inDocumentDestinationPath, "\", "/"))
+                                ClientContxt.Load(oTargetFolder)
                                 ClientContxt.ExecuteQuery()
                             Catch ex As Exception
-                                mi = oWeb.Lists.GetByTitle(sCustomRootFolder)
-                                ClientContxt.Load(mi.RootFolder)
+                                oDocumentLibrary = oWeb.Lists.GetByTitle(sCustomRootFolder)
+                                ClientContxt.Load(oDocumentLibrary.RootFolder)
                                 ClientContxt.ExecuteQuery()
-                                oFolderToAt = ClientContxt.Web.GetFolderByServerRelativeUrl(sSPSiteId & "/" & mi.RootFolder.Name & Replace(inDocumentDestinationPath, "\", "/"))
-                                ClientContxt.Load(oFolderToAt)
+                                oTargetFolder = ClientContxt.Web.GetFolderByServerRelativeUrl(sSPSiteId & "/" & oDocumentLibrary.RootFolder.Name & Replace(inDocumentDestinationPath, "\", "/"))
+                                ClientContxt.Load(oTargetFolder)
                                 ClientContxt.ExecuteQuery()
                             End Try
                         Catch ex As Exception
                             CloudMeWithChesee = ex.Message
-                            oFolderToAt = Nothing
+                            oTargetFolder = Nothing
                         End Try
 
-                        If oFolderToAt IsNot Nothing Then
+                        If oTargetFolder IsNot Nothing Then
                             While bMore
                                 'upload the file
                                 Try
 
-                                    WriteLogFiles("Upload file to " & oFolderToAt.Name & " directory...", ERRORTYPE.LOG, LOGFILETYPES.IMPORTER)
+                                    WriteLogFiles("Upload file to " & oTargetFolder.Name & " directory...", ERRORTYPE.LOG, LOGFILETYPES.IMPORTER)
 
                                     If oFileInfo.Length > 3145728 Then
                                         Try
                                             'use stream
                                             Dim bStreamWorking As Boolean = True
-                                            Dim iStreamErrorCodes As Integer = 0
+                                            Dim iStreamFailures As Integer = 0
 
                                             WriteLogFiles("Uploading using SaveBinaryDirect .... please wait", ERRORTYPE.LOG, LOGFILETYPES.IMPORTER)
 
                                             ' Use Using to automate the dispose part of memory allocation for file stream
                                             Using oStreamFile As New System.IO.FileStream(inDocumentPath, IO.FileMode.Open)
                                                 bStreamWorking = True
-                                                iStreamErrorCodes = 0
+                                                iStreamFailures = 0
                                                 While bStreamWorking
                                                     Try
-                                                        mi = oWeb.Lists.GetByTitle(sCustomRootFolder)
-                                                        ClientContxt.Load(mi.RootFolder)
+                                                        oDocumentLibrary = oWeb.Lists.GetByTitle(sCustomRootFolder)
+                                                        ClientContxt.Load(oDocumentLibrary.RootFolder)
                                                         ClientContxt.ExecuteQuery()
-                                                        WriteLogFiles("Uploading file to: ... " & mi.RootFolder.ServerRelativeUrl & "/" & oFolderToAt.Name & "/" & oFileInfo.Name, ERRORTYPE.LOG, LOGFILETYPES.IMPORTER)
-                                                        If iStreamErrorCodes = 0 Then
-                                                            Dim oFileToC As New FileCreationInformation()
-                                                            oFileToC.ContentStream = oStreamFile
-                                                            oFileToC.Url = System.IO.Path.GetFileName(oFileInfo.Name)
-                                                            oFileToC.Overwrite = True
-                                                            WriteLogFiles("Uploading file " & oFileToC.Url & " ....", ERRORTYPE.LOG, LOGFILETYPES.IMPORTER)
-                                                            oFileToUpload = oFolderToAt.Files.Add(oFileToC)
+                                                        WriteLogFiles("Uploading file to: ... " & oDocumentLibrary.RootFolder.ServerRelativeUrl & "/" & oTargetFolder.Name & "/" & oFileInfo.Name, ERRORTYPE.LOG, LOGFILETYPES.IMPORTER)
+                                                        If iStreamFailures = 0 Then
+                                                            Dim oStreamCreationInfo As New FileCreationInformation()
+                                                            oStreamCreationInfo.ContentStream = oStreamFile
+                                                            oStreamCreationInfo.Url = System.IO.Path.GetFileName(oFileInfo.Name)
+                                                            oStreamCreationInfo.Overwrite = True
+                                                            WriteLogFiles("Uploading file " & oStreamCreationInfo.Url & " ....", ERRORTYPE.LOG, LOGFILETYPES.IMPORTER)
+                                                            oFileToUpload = oTargetFolder.Files.Add(oStreamCreationInfo)
                                                             ClientContxt.Load(oFileToUpload)
                                                         End If
                                                         ClientContxt.ExecuteQuery()
-                                                        WriteLogFiles("Uploading file to: ... " & mi.RootFolder.ServerRelativeUrl & "/" & oFolderToAt.Name & "/" & oFileInfo.Name & " ... done", ERRORTYPE.LOG, LOGFILETYPES.IMPORTER)
+                                                        WriteLogFiles("Uploading file to: ... " & oDocumentLibrary.RootFolder.ServerRelativeUrl & "/" & oTargetFolder.Name & "/" & oFileInfo.Name & " ... done", ERRORTYPE.LOG, LOGFILETYPES.IMPORTER)
                                                         CloudMeWithChesee = "SP200"
                                                         bMore = False
                                                         bStreamWorking = False
@@ -1450,7 +1450,7 @@ Partial Public Class ComClass
                                                     Catch ex As Exception
                                                         WriteLogFiles("Upload failed ... error: " & ex.Message, -1, LOGFILETYPES.IMPORTER)
                                                         bStreamWorking = False
-                                                        iStreamErrorCodes = iStreamErrorCodes + 1
+                                                        iStreamFailures = iStreamFailures + 1
                                                     End Try
 
                                                 End While
@@ -1464,7 +1464,7 @@ Partial Public Class ComClass
                                         End Try
                                     Else
 
-                                        oFileToUpload = oFolderToAt.Files.Add(fCreationInfo)
+                                        oFileToUpload = oTargetFolder.Files.Add(fCreationInfo)
                                         ' should  manage to register the change and retract if errors
                                         ClientContxt.Load(oFileToUpload)
                                         ClientContxt.ExecuteQuery()
@@ -1473,7 +1473,7 @@ Partial Public Class ComClass
                                             CloudMeWithChesee = "SP200"
                                         End If
 
-                                        WriteLogFiles("Upload file to " & oFolderToAt.Name & " directory... success", ERRORTYPE.LOG, LOGFILETYPES.IMPORTER)
+                                        WriteLogFiles("Upload file to " & oTargetFolder.Name & " directory... success", ERRORTYPE.LOG, LOGFILETYPES.IMPORTER)
                                     End If
 
                                 Catch ex As WebException
@@ -1481,30 +1481,30 @@ Partial Public Class ComClass
                                     CloudMeWithChesee = ex.Message
                                     bMore = False
                                 Catch ex As ServerException
-                                    Dim bSPClassFullException As Boolean = True
-                                    Dim iSPClassFullExceptionCounter As Integer = 1
-                                    WriteLogFiles("Problem Upload file to " & oFolderToAt.Name & " trying level 2...", ERRORTYPE.LOG, LOGFILETYPES.IMPORTER)
+                                    Dim bNameTaken As Boolean = True
+                                    Dim iCopyNumber As Integer = 1
+                                    WriteLogFiles("Problem Upload file to " & oTargetFolder.Name & " trying level 2...", ERRORTYPE.LOG, LOGFILETYPES.IMPORTER)
                                     If ex.ServerErrorCode = -2130575257 Then
-                                        While bSPClassFullException
+                                        While bNameTaken
                                             Try
-                                                WriteLogFiles("Uploading file to " & oFolderToAt.Name & " already exists, adding new copy using level 2...", ERRORTYPE.LOG, LOGFILETYPES.IMPORTER)
-                                                fCreationInfo.Url = oFileInfo.Name.Split("."c)(0) & "(" & iSPClassFullExceptionCounter & ")" & oFileInfo.Extension
-                                                WriteLogFiles("Uploading file " & fCreationInfo.Url & " to " & oFolderToAt.Name & " using level 2...", ERRORTYPE.LOG, LOGFILETYPES.IMPORTER)
-                                                oFileToUpload = oFolderToAt.Files.Add(fCreationInfo)
+                                                WriteLogFiles("Uploading file to " & oTargetFolder.Name & " already exists, adding new copy using level 2...", ERRORTYPE.LOG, LOGFILETYPES.IMPORTER)
+                                                fCreationInfo.Url = oFileInfo.Name.Split("."c)(0) & "(" & iCopyNumber & ")" & oFileInfo.Extension
+                                                WriteLogFiles("Uploading file " & fCreationInfo.Url & " to " & oTargetFolder.Name & " using level 2...", ERRORTYPE.LOG, LOGFILETYPES.IMPORTER)
+                                                oFileToUpload = oTargetFolder.Files.Add(fCreationInfo)
                                                 ClientContxt.Load(oFileToUpload)
                                                 ClientContxt.ExecuteQuery()
                                                 If oFileToUpload IsNot Nothing Then
-                                                    WriteLogFiles("Uploading file " & fCreationInfo.Url & " to " & oFolderToAt.Name & " using level 2... success", ERRORTYPE.LOG, LOGFILETYPES.IMPORTER)
+                                                    WriteLogFiles("Uploading file " & fCreationInfo.Url & " to " & oTargetFolder.Name & " using level 2... success", ERRORTYPE.LOG, LOGFILETYPES.IMPORTER)
                                                     bMore = False
                                                 End If
-                                                bSPClassFullException = False
+                                                bNameTaken = False
                                                 CloudMeWithChesee = "SP200"
                                             Catch ex2 As Exception
-                                                WriteLogFiles("Uploading file " & fCreationInfo.Url & " to " & oFolderToAt.Name & " using level 2... failed", ERRORTYPE.ERRORS, LOGFILETYPES.IMPORTER)
+                                                WriteLogFiles("Uploading file " & fCreationInfo.Url & " to " & oTargetFolder.Name & " using level 2... failed", ERRORTYPE.ERRORS, LOGFILETYPES.IMPORTER)
                                                 ' only a name that is taken as well is worth another try
-                                                bSPClassFullException = TypeOf ex2 Is ServerException AndAlso CType(ex2, ServerException).ServerErrorCode = -2130575257
-                                                iSPClassFullExceptionCounter += 1
-                                                If Not bSPClassFullException Then
+                                                bNameTaken = TypeOf ex2 Is ServerException AndAlso CType(ex2, ServerException).ServerErrorCode = -2130575257
+                                                iCopyNumber += 1
+                                                If Not bNameTaken Then
                                                     CloudMeWithChesee = ex2.Message
                                                     bMore = False
                                                 End If
@@ -1513,13 +1513,13 @@ Partial Public Class ComClass
                                         End While
 
                                     Else
-                                        WriteLogFiles("Uploading file " & fCreationInfo.Url & " to " & oFolderToAt.Name & " error, Sharepoint server exception error: " & ex.Message, ERRORTYPE.ERRORS, LOGFILETYPES.IMPORTER)
+                                        WriteLogFiles("Uploading file " & fCreationInfo.Url & " to " & oTargetFolder.Name & " error, Sharepoint server exception error: " & ex.Message, ERRORTYPE.ERRORS, LOGFILETYPES.IMPORTER)
                                         CloudMeWithChesee = ex.Message
                                         bMore = False
                                     End If
 
                                 Catch ex As Exception
-                                    WriteLogFiles("Uploading file " & fCreationInfo.Url & " to " & oFolderToAt.Name & " error, general error: " & ex.Message, ERRORTYPE.ERRORS, LOGFILETYPES.IMPORTER)
+                                    WriteLogFiles("Uploading file " & fCreationInfo.Url & " to " & oTargetFolder.Name & " error, general error: " & ex.Message, ERRORTYPE.ERRORS, LOGFILETYPES.IMPORTER)
                                     CloudMeWithChesee = ex.Message
                                     bMore = False
                                 End Try
@@ -1536,8 +1536,8 @@ Partial Public Class ComClass
                                 WriteLogFiles("Checking FolderCreation flag ... allowed", ERRORTYPE.LOG, LOGFILETYPES.IMPORTER)
                                 '  create folder first
                                 sFolderStringCollection = inDocumentDestinationPath.Split(New String() {"\", "/"}, StringSplitOptions.None)
-                                mi = oWeb.Lists.GetByTitle(sCustomRootFolder)
-                                oSubFolder = mi.RootFolder.Folders
+                                oDocumentLibrary = oWeb.Lists.GetByTitle(sCustomRootFolder)
+                                oSubFolder = oDocumentLibrary.RootFolder.Folders
                                 ClientContxt.Load(oSubFolder)
                                 ClientContxt.ExecuteQuery()
 
@@ -1548,42 +1548,42 @@ Partial Public Class ComClass
                                         If CheckFolderExist(oSubFolder, sFolderName) Then
                                             sPathName = System.IO.Path.Combine(sPathName, sFolderName)
                                             Try
-                                                oFolderToAt = ClientContxt.Web.GetFolderByServerRelativeUrl(System.IO.Path.Combine(sSPSiteId, mi.RootFolder.ServerRelativeUrl, sPathName))
-                                                Console.WriteLine(System.IO.Path.Combine(sSPSiteId, mi.RootFolder.ServerRelativeUrl, sPathName).ToString)
-                                                ClientContxt.Load(oFolderToAt)
+                                                oTargetFolder = ClientContxt.Web.GetFolderByServerRelativeUrl(System.IO.Path.Combine(sSPSiteId, oDocumentLibrary.RootFolder.ServerRelativeUrl, sPathName))
+                                                Console.WriteLine(System.IO.Path.Combine(sSPSiteId, oDocumentLibrary.RootFolder.ServerRelativeUrl, sPathName).ToString)
+                                                ClientContxt.Load(oTargetFolder)
                                                 ClientContxt.ExecuteQuery()
                                             Catch ex As Exception
                                                 Try
-                                                    oFolderToAt = ClientContxt.Web.GetFolderByServerRelativeUrl(System.IO.Path.Combine(sSPSiteId, mi.RootFolder.Name, sPathName))
-                                                    Console.WriteLine(System.IO.Path.Combine(sSPSiteId, mi.RootFolder.Name, sPathName).ToString)
-                                                    ClientContxt.Load(oFolderToAt)
+                                                    oTargetFolder = ClientContxt.Web.GetFolderByServerRelativeUrl(System.IO.Path.Combine(sSPSiteId, oDocumentLibrary.RootFolder.Name, sPathName))
+                                                    Console.WriteLine(System.IO.Path.Combine(sSPSiteId, oDocumentLibrary.RootFolder.Name, sPathName).ToString)
+                                                    ClientContxt.Load(oTargetFolder)
                                                     ClientContxt.ExecuteQuery()
                                                 Catch ex2 As Exception
 
                                                 End Try
                                             End Try
 
-                                            If oFolderToAt IsNot Nothing Then
+                                            If oTargetFolder IsNot Nothing Then
                                                 'load folder 
-                                                oSubFolder = oFolderToAt.Folders
+                                                oSubFolder = oTargetFolder.Folders
                                                 ClientContxt.Load(oSubFolder)
                                                 ClientContxt.ExecuteQuery()
-                                                oFolderToAt = Nothing
+                                                oTargetFolder = Nothing
                                             End If
                                         Else
                                             ' create folder
                                             WriteLogFiles("Creating folder " & sFolderName & "... ", ERRORTYPE.LOG, LOGFILETYPES.IMPORTER)
                                             ' create new folder
-                                            If oFolderToAt Is Nothing Then
+                                            If oTargetFolder Is Nothing Then
                                                 'CLient.Folder doesn't seem to create if folder have the same name as Document
-                                                oFolderToAt = oSubFolder.Add(sFolderName)
+                                                oTargetFolder = oSubFolder.Add(sFolderName)
                                             Else
-                                                oFolderToAt = oFolderToAt.Folders.Add(sFolderName)
+                                                oTargetFolder = oTargetFolder.Folders.Add(sFolderName)
                                             End If
-                                            ClientContxt.Load(oFolderToAt)
+                                            ClientContxt.Load(oTargetFolder)
                                             ClientContxt.ExecuteQuery()
                                             WriteLogFiles("Creating folder " & sFolderName & "... success", ERRORTYPE.LOG, LOGFILETYPES.IMPORTER)
-                                            Console.WriteLine("Creating folder " & oFolderToAt.Name & "... success")
+                                            Console.WriteLine("Creating folder " & oTargetFolder.Name & "... success")
                                         End If
                                     End If
                                 Next
@@ -1593,8 +1593,8 @@ Partial Public Class ComClass
                                     Dim bFileCreated As Boolean = False
                                     ' if we reach here (last folder) then folder already created now upload file
                                     CloudMeWithChesee = ""
-                                    If oFolderToAt IsNot Nothing Then
-                                        WriteLogFiles("Uploading the file to folder " & oFolderToAt.Name & "... ", ERRORTYPE.LOG, LOGFILETYPES.IMPORTER)
+                                    If oTargetFolder IsNot Nothing Then
+                                        WriteLogFiles("Uploading the file to folder " & oTargetFolder.Name & "... ", ERRORTYPE.LOG, LOGFILETYPES.IMPORTER)
                                         Do Until bFileCreated
                                             Try
                                                 ' could be a very large file if so we better combine buffer stream to make a 
@@ -1612,47 +1612,47 @@ Partial Public Class ComClass
                                                         Continue Do
                                                     End Try
                                                 Else
-                                                    WriteLogFiles("Uploading the file " & oFileInfo.Name & " to folder " & oFolderToAt.Name & "... ", ERRORTYPE.LOG, LOGFILETYPES.IMPORTER)
-                                                    oFileToUpload = oFolderToAt.Files.Add(fCreationInfo)
+                                                    WriteLogFiles("Uploading the file " & oFileInfo.Name & " to folder " & oTargetFolder.Name & "... ", ERRORTYPE.LOG, LOGFILETYPES.IMPORTER)
+                                                    oFileToUpload = oTargetFolder.Files.Add(fCreationInfo)
                                                     ' should  manage to register the change and retract if errors
                                                     ClientContxt.Load(oFileToUpload)
                                                     ClientContxt.ExecuteQuery()
                                                     If oFileToUpload IsNot Nothing Then
-                                                        WriteLogFiles("Uploading the file " & oFileInfo.Name & " to folder " & oFolderToAt.Name & "... success", ERRORTYPE.LOG, LOGFILETYPES.IMPORTER)
+                                                        WriteLogFiles("Uploading the file " & oFileInfo.Name & " to folder " & oTargetFolder.Name & "... success", ERRORTYPE.LOG, LOGFILETYPES.IMPORTER)
                                                         bFileCreated = True
                                                         CloudMeWithChesee = "SP200"
                                                     End If
                                                 End If
 
                                             Catch ex As WebException
-                                                WriteLogFiles("Uploading file " & oFileInfo.Name & " to " & oFolderToAt.Name & " error, webexception error: " & ex.Message, ERRORTYPE.ERRORS, LOGFILETYPES.IMPORTER)
+                                                WriteLogFiles("Uploading file " & oFileInfo.Name & " to " & oTargetFolder.Name & " error, webexception error: " & ex.Message, ERRORTYPE.ERRORS, LOGFILETYPES.IMPORTER)
                                                 CloudMeWithChesee = ex.Message
                                                 bFileCreated = True
                                             Catch ex As ServerException
-                                                Dim bSPClassFullException As Boolean = True
-                                                Dim iSPClassFullExceptionCounter As Integer = 1
-                                                WriteLogFiles("Problem Upload file to " & oFolderToAt.Name & " trying level 2...", ERRORTYPE.LOG, LOGFILETYPES.IMPORTER)
+                                                Dim bNameTaken As Boolean = True
+                                                Dim iCopyNumber As Integer = 1
+                                                WriteLogFiles("Problem Upload file to " & oTargetFolder.Name & " trying level 2...", ERRORTYPE.LOG, LOGFILETYPES.IMPORTER)
                                                 If ex.ServerErrorCode = -2130575257 Then
-                                                    While bSPClassFullException
+                                                    While bNameTaken
                                                         Try
-                                                            WriteLogFiles("Uploading file to " & oFolderToAt.Name & " already exists, adding new copy using level 2...", ERRORTYPE.LOG, LOGFILETYPES.IMPORTER)
-                                                            fCreationInfo.Url = oFileInfo.Name.Split("."c)(0) & "(" & iSPClassFullExceptionCounter & ")" & oFileInfo.Extension
-                                                            WriteLogFiles("Uploading file " & fCreationInfo.Url & " to " & oFolderToAt.Name & " using level 2...", ERRORTYPE.LOG, LOGFILETYPES.IMPORTER)
-                                                            oFileToUpload = oFolderToAt.Files.Add(fCreationInfo)
+                                                            WriteLogFiles("Uploading file to " & oTargetFolder.Name & " already exists, adding new copy using level 2...", ERRORTYPE.LOG, LOGFILETYPES.IMPORTER)
+                                                            fCreationInfo.Url = oFileInfo.Name.Split("."c)(0) & "(" & iCopyNumber & ")" & oFileInfo.Extension
+                                                            WriteLogFiles("Uploading file " & fCreationInfo.Url & " to " & oTargetFolder.Name & " using level 2...", ERRORTYPE.LOG, LOGFILETYPES.IMPORTER)
+                                                            oFileToUpload = oTargetFolder.Files.Add(fCreationInfo)
                                                             ClientContxt.Load(oFileToUpload)
                                                             ClientContxt.ExecuteQuery()
                                                             If oFileToUpload IsNot Nothing Then
-                                                                WriteLogFiles("Uploading file " & fCreationInfo.Url & " to " & oFolderToAt.Name & " using level 2... success", ERRORTYPE.LOG, LOGFILETYPES.IMPORTER)
+                                                                WriteLogFiles("Uploading file " & fCreationInfo.Url & " to " & oTargetFolder.Name & " using level 2... success", ERRORTYPE.LOG, LOGFILETYPES.IMPORTER)
                                                                 bFileCreated = True
                                                             End If
-                                                            bSPClassFullException = False
+                                                            bNameTaken = False
                                                             CloudMeWithChesee = "SP200"
                                                         Catch ex2 As Exception
-                                                            WriteLogFiles("Uploading file " & fCreationInfo.Url & " to " & oFolderToAt.Name & " using level 2... failed", ERRORTYPE.ERRORS, LOGFILETYPES.IMPORTER)
+                                                            WriteLogFiles("Uploading file " & fCreationInfo.Url & " to " & oTargetFolder.Name & " using level 2... failed", ERRORTYPE.ERRORS, LOGFILETYPES.IMPORTER)
                                                             ' only a name that is taken as well is worth another try
-                                                            bSPClassFullException = TypeOf ex2 Is ServerException AndAlso CType(ex2, ServerException).ServerErrorCode = -2130575257
-                                                            iSPClassFullExceptionCounter += 1
-                                                            If Not bSPClassFullException Then
+                                                            bNameTaken = TypeOf ex2 Is ServerException AndAlso CType(ex2, ServerException).ServerErrorCode = -2130575257
+                                                            iCopyNumber += 1
+                                                            If Not bNameTaken Then
                                                                 CloudMeWithChesee = ex2.Message
                                                                 bFileCreated = True
                                                             End If
@@ -1661,13 +1661,13 @@ Partial Public Class ComClass
                                                     End While
 
                                                 Else
-                                                    WriteLogFiles("Uploading file " & fCreationInfo.Url & " to " & oFolderToAt.Name & " error, Sharepoint server exception error: " & ex.Message, ERRORTYPE.ERRORS, LOGFILETYPES.IMPORTER)
+                                                    WriteLogFiles("Uploading file " & fCreationInfo.Url & " to " & oTargetFolder.Name & " error, Sharepoint server exception error: " & ex.Message, ERRORTYPE.ERRORS, LOGFILETYPES.IMPORTER)
                                                     CloudMeWithChesee = ex.Message
                                                     bFileCreated = True
                                                 End If
 
                                             Catch ex As Exception
-                                                WriteLogFiles("Uploading file " & fCreationInfo.Url & " to " & oFolderToAt.Name & " error, general error: " & ex.Message, ERRORTYPE.ERRORS, LOGFILETYPES.IMPORTER)
+                                                WriteLogFiles("Uploading file " & fCreationInfo.Url & " to " & oTargetFolder.Name & " error, general error: " & ex.Message, ERRORTYPE.ERRORS, LOGFILETYPES.IMPORTER)
                                                 bFileCreated = True
                                                 CloudMeWithChesee = ex.Message
                                             End Try
@@ -1852,11 +1852,11 @@ Partial Public Class ComClass
                 ResetErrorStatus()
                 WriteErrorLog("********************************************************************************", ERRORTYPE.ERRORS, LOGFILETYPES.IMPORTER)
             End If
-            Dim dEndTime As TimeSpan = Now.Subtract(dStartTime)
-            Dim dataElapsedTime As String = dEndTime.Hours & " hrs  " & dEndTime.Minutes & " min  " & dEndTime.Seconds & " sec  " & dEndTime.Milliseconds & " msec"
+            Dim tsElapsedTime As TimeSpan = Now.Subtract(dStartTime)
+            Dim sElapsedTime As String = tsElapsedTime.Hours & " hrs  " & tsElapsedTime.Minutes & " min  " & tsElapsedTime.Seconds & " sec  " & tsElapsedTime.Milliseconds & " msec"
             WriteLogFiles("Import routine finished - HAVE A GOOD DAY!", ERRORTYPE.LOG, LOGFILETYPES.IMPORTER)
             WriteLogFiles("********************************************************************************", ERRORTYPE.LOG, LOGFILETYPES.IMPORTER)
-            WriteLogFiles("Elapsed time " & vbTab & dataElapsedTime, ERRORTYPE.LOG, LOGFILETYPES.IMPORTER)
+            WriteLogFiles("Elapsed time " & vbTab & sElapsedTime, ERRORTYPE.LOG, LOGFILETYPES.IMPORTER)
             WriteLogFiles("Imported: " & _ELLERA_FILE_IMPORTED & vbTab & "Failed: " & _ELLERA_FILE_NOTIMPORTED, ERRORTYPE.LOG, LOGFILETYPES.IMPORTER)
             LockedLogFileAndShow()
             Try
@@ -1900,7 +1900,7 @@ Partial Public Class ComClass
 
                     If ClientContxt IsNot Nothing Then
                         ''Get most up to date number of current files
-                        Dim iReturnValue As Integer = _DM_CURRENT_FILES_COUNT + 1
+                        Dim iNewFilesCount As Integer = _DM_CURRENT_FILES_COUNT + 1
                         For Each sItems As String In _BPSPBFILESITEMSARRAY
                             If sItems <> "bpsnovalue" And GetSharepointDocumentStatus(sItems) = ModerationStatusType.none Then
                                 If sFolderCollection = "" Then
@@ -1919,7 +1919,7 @@ Partial Public Class ComClass
                         sResult = CloudMeWithChesee(_DM_NEWFILENAME, Replace(sFolderCollection, "\", "/"), _CheckInAll <> 0, inSuppressFolderCreations)
 
                         If sResult = "SP200" Then
-                            _DM_CURRENT_FILES_COUNT = iReturnValue
+                            _DM_CURRENT_FILES_COUNT = iNewFilesCount
 
                             ' move files to backup folder
 
@@ -1978,12 +1978,12 @@ Partial Public Class ComClass
     ''' <remarks></remarks>
     Private Function AddTheChesee(ByVal inPbFile As String) As Boolean
         Dim bValidFile As Boolean = False
-        Dim iLoc As Integer
+        Dim iValueLength As Integer
         Dim oFileInfo As System.IO.FileInfo
-        Dim sClientCode As String = ""
-        Dim sDocsName As String = ""
+        Dim sFieldValue As String = ""
+        Dim sFieldName As String = ""
         Dim sTemp As String
-        Dim sFileName As String = ""
+        Dim sLine As String = ""
         Dim sValue() As String
 
         Try
@@ -2000,28 +2000,28 @@ Partial Public Class ComClass
             If System.IO.File.Exists(inPbFile) Then
                 sValue = System.IO.File.ReadAllLines(inPbFile)
                 'check for new file 
-                For Each sFileName In sValue
-                    If sFileName = "" Then
+                For Each sLine In sValue
+                    If sLine = "" Then
                         Exit For
                     End If
                     'get current line, find the colon position 
-                    sDocsName = sFileName.Substring(0, 15)
-                    iLoc = sFileName.Length - (sDocsName.Length + 2) 'why do we have to do that?!!
-                    sClientCode = sFileName.Substring(17, iLoc).Trim ' well it will always be +2 higher than normal e.g :a, it will be 3 or +2
-                    sDocsName = sDocsName.Split(":"c)(0).TrimEnd
+                    sFieldName = sLine.Substring(0, 15)
+                    iValueLength = sLine.Length - (sFieldName.Length + 2) 'why do we have to do that?!!
+                    sFieldValue = sLine.Substring(17, iValueLength).Trim ' well it will always be +2 higher than normal e.g :a, it will be 3 or +2
+                    sFieldName = sFieldName.Split(":"c)(0).TrimEnd
 
-                    Select Case sDocsName
+                    Select Case sFieldName
                         Case "Docname"
-                            If sClientCode.Trim.Length <= 0 Then
+                            If sFieldValue.Trim.Length <= 0 Then
                                 _BPSERR = BPSERR.ERRDOCNAMEISMISSING
                                 _BPSERRSTRING = "Required field ''DocName'' is missing - Import will not importing this file - correct the problem and try again"
                                 bValidFile = False
                                 Exit For
                             Else
-                                _DM_FILENAME = sClientCode
+                                _DM_FILENAME = sFieldValue
                             End If
                         Case "filename"
-                            If sClientCode.Trim.Length <= 0 Then
+                            If sFieldValue.Trim.Length <= 0 Then
                                 _BPSERR = BPSERR.ERRFILENAMEISMISSING
                                 _BPSERRSTRING = "Required field ''filename'' is missing - Import will not importing this file - correct the problem and try again"
                                 bValidFile = False
@@ -2029,12 +2029,12 @@ Partial Public Class ComClass
                             Else
                                 Try
                                     ' check for file existence 
-                                    If System.IO.File.Exists(sClientCode) Then
-                                        oFileInfo = New System.IO.FileInfo(sClientCode)
+                                    If System.IO.File.Exists(sFieldValue) Then
+                                        oFileInfo = New System.IO.FileInfo(sFieldValue)
                                         _DM_NEWFILENAME = oFileInfo.FullName ' get the latest file name to replace the old file name
                                         _ELLERA_BACKUPFILENAME = Date.Now.ToString("ddmmyyyyhhmmss") & "." & oFileInfo.Name
                                     Else
-                                        Throw New Exception("Problem processing file " & sClientCode)
+                                        Throw New Exception("Problem processing file " & sFieldValue)
                                     End If
                                 Catch ex As Exception
                                     _BPSERR = BPSERR.ERRFILENAMEISMISSING
@@ -2045,26 +2045,26 @@ Partial Public Class ComClass
 
                             End If
                         Case "checkinall"
-                            If sClientCode = "1" Or sClientCode.Equals("True") Then
+                            If sFieldValue = "1" Or sFieldValue.Equals("True") Then
                                 _CheckInAll = 1
                             Else
                                 _CheckInAll = 0
                             End If
                         Case Else
-                            If sDocsName.Contains("Custom") Then
-                                sTemp = Replace(sDocsName, "Custom", "")
+                            If sFieldName.Contains("Custom") Then
+                                sTemp = Replace(sFieldName, "Custom", "")
                                 If sTemp = 1 And _CheckInAll = 0 Then
-                                    If sClientCode = "" Then
+                                    If sFieldValue = "" Then
                                         _BPSERR = BPSERR.ERREXTRAFILINGCABINETNOTEXISTS
-                                        _BPSERRSTRING = "There is a problem with Custom field on field" & sDocsName & " - The Field missing a value - Import will not importing this file - correct the problem and try again"
+                                        _BPSERRSTRING = "There is a problem with Custom field on field" & sFieldName & " - The Field missing a value - Import will not importing this file - correct the problem and try again"
                                         bValidFile = False
                                         Exit For
                                     End If
                                 End If
-                                If sClientCode.Trim.Length <= 0 Then
-                                    sClientCode = "bpsnovalue"
+                                If sFieldValue.Trim.Length <= 0 Then
+                                    sFieldValue = "bpsnovalue"
                                 End If
-                                _BPSPBFILESITEMSARRAY.Add(sClientCode)
+                                _BPSPBFILESITEMSARRAY.Add(sFieldValue)
                             End If
 
                     End Select
