@@ -118,7 +118,7 @@ Partial Public Class ComClass
 
             If _DM_ASSEMBLYLOADED Then
                 'Prepare and write header for logfiles
-                PrepareLogFile("DM_Imports")
+                PrepareLogFile(ELLERA_DMIMPORTLOGFOLDER)
                 WriteLogFiles("Paper Buster - MYOB AE Import v" & My.Application.Info.Version.Major & "." & My.Application.Info.Version.Minor & "." & My.Application.Info.Version.MajorRevision, ERRORTYPE.LOG, LOGFILETYPES.IMPORTER)
                 WriteLogFiles("Import routine started - GOOD LUCK!", ERRORTYPE.LOG, LOGFILETYPES.IMPORTER)
                 WriteLogFiles("********************************************************************************", ERRORTYPE.LOG, LOGFILETYPES.IMPORTER)
@@ -341,7 +341,7 @@ Partial Public Class ComClass
                         Next
                         'add into document list
                         WriteLogFiles("Adding document audit trail...", ERRORTYPE.LOG, LOGFILETYPES.IMPORTER)
-                        AddDocumentAuditTrail(iLatestDocId, 1, 10, Now(), _DM_AUTHORID, "", "Paper Buster Import")
+                        AddDocumentAuditTrail(iLatestDocId, 1, AUDITTRAIL.CREATE, Now(), _DM_AUTHORID, "", "Paper Buster Import")
                         WriteLogFiles("Adding document audit trail... done", ERRORTYPE.LOG, LOGFILETYPES.IMPORTER)
 
                         'init file transfer
@@ -670,7 +670,7 @@ Partial Public Class ComClass
                                                     Else
                                                         _DM_APPROVALREQUIRED = 0
                                                     End If
-                                                    WriteLogFiles("Approval Required: " & sValue(1).ToString, ERRORTYPE.LOG, LOGFILETYPES.IMPORTER)
+                                                    WriteLogFiles("Approval Required: " & sValue(1), ERRORTYPE.LOG, LOGFILETYPES.IMPORTER)
                                                 Case "documentstatus"
                                                     If sValue(1) <> "" Then
                                                         _ELLERA_DOCUMENTSTATUS = sValue(1).Trim
@@ -828,18 +828,18 @@ Partial Public Class ComClass
 
             'Validate if PBConfig.xml exists on C:\ProgramData\ELLERA folder
             DEFAULTSETTINGPATH = IO.Path.Combine(DEFAULTLOGFOLDER, GetOtherSettingsFilename)
-            WriteLogFiles("Validating other settings for processing in ... " & DEFAULTSETTINGPATH.ToString, ERRORTYPE.LOG, LOGFILETYPES.IMPORTER)
+            WriteLogFiles("Validating other settings for processing in ... " & DEFAULTSETTINGPATH, ERRORTYPE.LOG, LOGFILETYPES.IMPORTER)
             bHasSettingsFile = System.IO.File.Exists(DEFAULTSETTINGPATH)
             If bHasSettingsFile = False Then
                 'Log if PBConfig.xml not found in the default folder
                 ' Validating if PBConfig.xml exists on Assembly Location (C:\Program Files(x86)\MYOB\Knowledge Management\Document Manager
-                WriteLogFiles("Settings for processing in ... " & DEFAULTSETTINGPATH.ToString & " ... not found", ERRORTYPE.LOG, LOGFILETYPES.IMPORTER)
+                WriteLogFiles("Settings for processing in ... " & DEFAULTSETTINGPATH & " ... not found", ERRORTYPE.LOG, LOGFILETYPES.IMPORTER)
                 DEFAULTSETTINGPATH = IO.Path.Combine(System.IO.Path.GetDirectoryName(System.Reflection.Assembly.GetExecutingAssembly.Location), GetOtherSettingsFilename)
-                WriteLogFiles("Validating other settings for processing in ... " & DEFAULTSETTINGPATH.ToString, ERRORTYPE.LOG, LOGFILETYPES.IMPORTER)
+                WriteLogFiles("Validating other settings for processing in ... " & DEFAULTSETTINGPATH, ERRORTYPE.LOG, LOGFILETYPES.IMPORTER)
                 bHasSettingsFile = System.IO.File.Exists(DEFAULTSETTINGPATH)
                 If bHasSettingsFile = False Then
                     'Log if -pbsettings not found in Assembly Location (C:\Program Files(x86)\MYOB\Knowledge Management\Document Manager
-                    WriteLogFiles("Settings for processing in ... " & DEFAULTSETTINGPATH.ToString & " ... not found", ERRORTYPE.LOG, LOGFILETYPES.IMPORTER)
+                    WriteLogFiles("Settings for processing in ... " & DEFAULTSETTINGPATH & " ... not found", ERRORTYPE.LOG, LOGFILETYPES.IMPORTER)
                 End If
             End If
             If bHasSettingsFile Then
@@ -951,7 +951,7 @@ Partial Public Class ComClass
             dStartTime = Now()
 
             ' start log file creation
-            PrepareLogFiles(CheckDirectory(_sDefaultLogFile) & "DM_Validations")
+            PrepareLogFiles(CheckDirectory(_sDefaultLogFile) & ELLERA_DMVALIDATION)
 
             'start write log file
             WriteLogFiles("Paper Buster - MYOB AE Validation v" & My.Application.Info.Version.Major & "." & My.Application.Info.Version.Minor & "." & My.Application.Info.Version.MajorRevision, ERRORTYPE.LOG, LOGFILETYPES.VALIDATOR)
@@ -1084,7 +1084,7 @@ Partial Public Class ComClass
 
                                     iLastposition = UBound(oRoots) - 1
                                     For iLoop = 0 To iLastposition
-                                        sNewFilepath &= CheckDirectory(oRoots(iLoop).ToString)
+                                        sNewFilepath &= CheckDirectory(oRoots(iLoop))
                                         If Not System.IO.Directory.Exists(CheckDirectory(sBackupfolder) & sNewFilepath) Then
                                             System.IO.Directory.CreateDirectory(CheckDirectory(sBackupfolder) & sNewFilepath)
                                         End If
@@ -1124,8 +1124,7 @@ Partial Public Class ComClass
                     Try
                         sFileName = New System.IO.FileInfo(sFilePath).Name
 
-                        Dim oFFileInfo As System.IO.FileInfo = New System.IO.FileInfo(sFilePath)
-                        sConstructString = oFFileInfo.DirectoryName
+                        sConstructString = New System.IO.FileInfo(sFilePath).DirectoryName
                         sLastString = Replace(sFilePath, inRootPath, "").Replace(sFileName, "")
                         oRoots = sLastString.Split("\"c, "/"c)
                         WriteLogFiles("Optimising directory..." & sConstructString, ERRORTYPE.LOG, LOGFILETYPES.VALIDATOR)
@@ -1549,13 +1548,13 @@ Partial Public Class ComClass
                                             sPathName = System.IO.Path.Combine(sPathName, sFolderName)
                                             Try
                                                 oTargetFolder = ClientContxt.Web.GetFolderByServerRelativeUrl(System.IO.Path.Combine(sSPSiteId, oDocumentLibrary.RootFolder.ServerRelativeUrl, sPathName))
-                                                Console.WriteLine(System.IO.Path.Combine(sSPSiteId, oDocumentLibrary.RootFolder.ServerRelativeUrl, sPathName).ToString)
+                                                Console.WriteLine(System.IO.Path.Combine(sSPSiteId, oDocumentLibrary.RootFolder.ServerRelativeUrl, sPathName))
                                                 ClientContxt.Load(oTargetFolder)
                                                 ClientContxt.ExecuteQuery()
                                             Catch ex As Exception
                                                 Try
                                                     oTargetFolder = ClientContxt.Web.GetFolderByServerRelativeUrl(System.IO.Path.Combine(sSPSiteId, oDocumentLibrary.RootFolder.Name, sPathName))
-                                                    Console.WriteLine(System.IO.Path.Combine(sSPSiteId, oDocumentLibrary.RootFolder.Name, sPathName).ToString)
+                                                    Console.WriteLine(System.IO.Path.Combine(sSPSiteId, oDocumentLibrary.RootFolder.Name, sPathName))
                                                     ClientContxt.Load(oTargetFolder)
                                                     ClientContxt.ExecuteQuery()
                                                 Catch ex2 As Exception
