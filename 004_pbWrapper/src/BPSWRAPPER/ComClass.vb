@@ -297,7 +297,7 @@ Partial Public Class ComClass
                     ''Get most up to date number of current files
 
                     WriteLogFiles("Configuring document count... ", ERRORTYPE.LOG, LOGFILETYPES.IMPORTER)
-                    If _DM_CURRENT_FILES_COUNT > _DM__MAXIMUM_NUMBER_OF_FILES Then
+                    If _DM_CURRENT_FILES_COUNT > _DM_MAXIMUM_NUMBER_OF_FILES Then
                         'Max number of files reached, therefore we have to create new folder on the FS to put the files on
                         _DM_LATEST_FS_FOLDER = sNewFileStoreFolder
                         bMaxReached = True
@@ -800,7 +800,7 @@ Partial Public Class ComClass
         Try
             ' this is important, dont mess with them values here
             ' max number of files
-            _DM__MAXIMUM_NUMBER_OF_FILES = GetDMConfigurationValue("DM_MAXIMUM_NUMBER_OF_FILES")
+            _DM_MAXIMUM_NUMBER_OF_FILES = GetDMConfigurationValue("DM_MAXIMUM_NUMBER_OF_FILES")
             ' current number of files
             _DM_CURRENT_FILES_COUNT = GetDMConfigurationValue("DM_CURRENT_FILES_COUNT")
             ' most current root folder for file storage
@@ -951,7 +951,7 @@ Partial Public Class ComClass
             dStartTime = Now()
 
             ' start log file creation
-            PrepareLogFiles(CheckDirectory(_sDefaultLogFile) & ELLERA_DMVALIDATION)
+            PrepareLogFiles(CheckDirectory(_sDefaultLogFolder) & ELLERA_DMVALIDATION)
 
             'start write log file
             WriteLogFiles("Paper Buster - MYOB AE Validation v" & My.Application.Info.Version.Major & "." & My.Application.Info.Version.Minor & "." & My.Application.Info.Version.MajorRevision, ERRORTYPE.LOG, LOGFILETYPES.VALIDATOR)

@@ -150,7 +150,7 @@ Module ComSharedModule
 
     ' pb document properties
     Friend _DM_CURRENT_FILES_COUNT As Int32
-    Friend _DM__MAXIMUM_NUMBER_OF_FILES As Int32
+    Friend _DM_MAXIMUM_NUMBER_OF_FILES As Int32
     Friend _DM_LATEST_FS_FOLDER As String
     Friend _DM_FILESTORE As String
     Friend _DM_DATACONNECTIONSTRING As String
@@ -211,7 +211,7 @@ Module ComSharedModule
     Friend _ELLERA_DOCUMENTSTATUS As DOCUMENTSTATUS = DOCUMENTSTATUS.COMPLETE
 
     ' Needed for logs
-    Friend _sDefaultLogFile As String = System.Environment.GetFolderPath(Environment.SpecialFolder.CommonApplicationData) & "\ELLERA\ATOJalvoNix\logFiles"
+    Friend _sDefaultLogFolder As String = System.Environment.GetFolderPath(Environment.SpecialFolder.CommonApplicationData) & "\ELLERA\ATOJalvoNix\logFiles"
 
     ' Needed to watch for pb file
     Friend _aPBFilesList As New ArrayList
@@ -250,7 +250,6 @@ Module ComSharedModule
 
     ' MYOB AE Configuration 
     Private Function GetMyobAECentralPath() As String
-        Dim sXMLConfig As String
         Dim sXMLConfigx64 As String
         Dim sXMLConfigx86 As String
 
@@ -305,7 +304,6 @@ Module ComSharedModule
     ''' </summary>
     Friend Function GetMYOBAEDataConnectionString() As String
         Dim oNode As XmlNode
-        Dim sConnectionString As String = ""
         Dim sXMLConfig As String
         Dim sConnection As String = ""
 
@@ -399,7 +397,7 @@ Module ComSharedModule
     End Property
     Friend ReadOnly Property DEFAULTLOGFOLDER() As String
         Get
-            Return _sDefaultLogFile
+            Return _sDefaultLogFolder
         End Get
     End Property
     Friend ReadOnly Property NUMBEROFPBFILES() As Integer
@@ -425,9 +423,7 @@ Module ComSharedModule
 
     'preparing logs
     Friend Sub PrepareLogFile(Optional inLogFolder As String = ELLERA_DMIMPORTLOGFOLDER)
-        Dim sLogFileExists As String = ""
-        Dim sVldLogFileExists As String = ""
-        Dim sTestingFile As String = ""
+        Dim sLogFilePath As String = ""
 
         Try
             ' if log file is empty or not specified then change the path the
@@ -440,17 +436,17 @@ Module ComSharedModule
             ' The directory is set only while it is empty. A later call with a different
             ' inLogFolder keeps the first directory and only changes _sLogFileType.
             If _sLogFileDirectory = "" Then
-                _sLogFileDirectory = CheckDirectory(_sDefaultLogFile) & inLogFolder
+                _sLogFileDirectory = CheckDirectory(_sDefaultLogFolder) & inLogFolder
             End If
             _sLogFileType = inLogFolder
 
             ' Only the import and SharePoint folder names produce a file path. Any other value
             ' leaves the path as "", and File.Create then throws.
             If inLogFolder = ELLERA_DMIMPORTLOGFOLDER Then
-                sLogFileExists = CheckDirectory(_sLogFileDirectory) & GetLogFile("AEintegration")
+                sLogFilePath = CheckDirectory(_sLogFileDirectory) & GetLogFile("AEintegration")
 
             ElseIf inLogFolder = ELLERA_SHAREPOINTLOGFOLDER Then
-                sLogFileExists = CheckDirectory(_sLogFileDirectory) & GetLogFile("SPintegrations")
+                sLogFilePath = CheckDirectory(_sLogFileDirectory) & GetLogFile("SPintegrations")
             End If
 
             ' The directory must exist before File.Create, which does not create missing folders.
@@ -458,8 +454,8 @@ Module ComSharedModule
                 Directory.CreateDirectory(_sLogFileDirectory)
             End If
 
-            If Not System.IO.File.Exists(sLogFileExists) Then
-                System.IO.File.Create(sLogFileExists).Close()
+            If Not System.IO.File.Exists(sLogFilePath) Then
+                System.IO.File.Create(sLogFilePath).Close()
             End If
 
         Catch ex As Exception
@@ -468,27 +464,25 @@ Module ComSharedModule
         End Try
     End Sub
     Friend Sub PrepareLogFiles(inLogFilePath As String)
-        Dim sLogFileExists As String = ""
-        Dim sVldLogFileExists As String = ""
-        Dim sTestingFile As String = ""
+        Dim sValidationLogFilePath As String = ""
 
         ' The validation file is created under inLogFilePath, but WriteLogFiles and WriteErrorLog
         ' write validation entries under _sValidatorLofFileDirectory. Callers must pass that same
         ' folder for the two to agree.
-        sVldLogFileExists = CheckDirectory(inLogFilePath) & GetValidationLogFile()
+        sValidationLogFilePath = CheckDirectory(inLogFilePath) & GetValidationLogFile()
 
         Try
             ' if log file is empty or not specified then change the path the
             If _sValidatorLofFileDirectory = "" Then
-                _sValidatorLofFileDirectory = CheckDirectory(_sDefaultLogFile) & ELLERA_DMVALIDATION
+                _sValidatorLofFileDirectory = CheckDirectory(_sDefaultLogFolder) & ELLERA_DMVALIDATION
             End If
 
             If Not Directory.Exists(inLogFilePath) Then
                 Directory.CreateDirectory(inLogFilePath)
             End If
 
-            If Not System.IO.File.Exists(sVldLogFileExists) Then
-                System.IO.File.Create(sVldLogFileExists).Close()
+            If Not System.IO.File.Exists(sValidationLogFilePath) Then
+                System.IO.File.Create(sValidationLogFilePath).Close()
             End If
 
         Catch ex As Exception
@@ -614,13 +608,13 @@ Module ComSharedModule
                 ' The prefixes "^^Log", "##Error" and "**Info" followed by a tab mark the entry
                 ' type. Timestamps use a 12-hour clock with AM/PM.
                 If inErrorType = ERRORTYPE.LOG Then
-                    oStreamWriter.WriteLine("^^Log" & Chr(9) & Now.ToString("dd MMM yyyy hh mm ss tt") & Chr(9) & ": " &
+                    oStreamWriter.WriteLine("^^Log" & vbTab & Now.ToString("dd MMM yyyy hh mm ss tt") & vbTab & ": " &
                                             inMessage)
                 ElseIf inErrorType = ERRORTYPE.ERRORS Then
-                    oStreamWriter.WriteLine(Now.ToString("##Error" & Chr(9) & "dd MMM yyyy hh mm ss tt") & Chr(9) & ": " &
+                    oStreamWriter.WriteLine(Now.ToString("##Error" & vbTab & "dd MMM yyyy hh mm ss tt") & vbTab & ": " &
                                             inMessage)
                 ElseIf inErrorType = ERRORTYPE.INFORMATION Then
-                    oStreamWriter.WriteLine("**Info" & Chr(9) & Now.ToString("dd MMM yyyy hh mm ss tt") & Chr(9) & ": " &
+                    oStreamWriter.WriteLine("**Info" & vbTab & Now.ToString("dd MMM yyyy hh mm ss tt") & vbTab & ": " &
                                             inMessage)
                 End If
             End If
@@ -1179,21 +1173,20 @@ Module ComSharedModule
     ''' ExtraValue rows. Returns "" when nothing matches.
     ''' </summary>
     Friend Function GetExtraValueId(ByVal inExtraValue As String, ByVal inFilingCabinetID As Integer) As String
-        Dim aFilingCabinetArrayList As New ArrayList
         Dim sExtraValueId As String = ""
         Dim sExtraFieldId As String = ""
         Dim sExtraValueStr As String
-        Dim sFieldValue As String
+        Dim sInputFieldName As String
         Dim sFieldName As String
         Dim sMessage As String
-        Dim sExtrFieldName As String
+        Dim sRowValueStr As String
         Dim oSQLConnection As New SqlConnection(_MyobAEConnectionString)
         Dim oSQLCommand As New SqlCommand
         Dim oSQLDataReader As SqlDataReader
 
         ' These splits run before the Try. An input with no backslash throws
         ' IndexOutOfRangeException here, and the Finally logging does not see it.
-        sFieldValue = inExtraValue.Split("\"c)(0)
+        sInputFieldName = inExtraValue.Split("\"c)(0)
         sExtraValueStr = inExtraValue.Split("\"c)(1)
         sFieldName = ""
 
@@ -1211,8 +1204,8 @@ Module ComSharedModule
             ' The match on the default value is exact and case-sensitive, and the loop does not
             ' stop at the first hit, so the last matching row wins.
             While oSQLDataReader.Read()
-                sExtrFieldName = oSQLDataReader("DefaultValueStr").ToString
-                If sExtrFieldName = sExtraValueStr Then
+                sRowValueStr = oSQLDataReader("DefaultValueStr").ToString
+                If sRowValueStr = sExtraValueStr Then
                     sExtraValueId = oSQLDataReader("DefaultValueId").ToString
                 End If
             End While
@@ -1228,11 +1221,10 @@ Module ComSharedModule
                 While oSQLDataReader.Read()
                     sFieldName = oSQLDataReader("FieldName").ToString
                     ' ignore spaces
-                    If LCase(Replace(sFieldName, " ", "")) = LCase(Replace(sFieldValue, " ", "")) Then
+                    If LCase(Replace(sFieldName, " ", "")) = LCase(Replace(sInputFieldName, " ", "")) Then
                         ' Field names are compared in lower case with spaces removed, so "Tax
                         ' Year" matches a field named "TaxYear". The first matching field is used.
-                        sExtrFieldName = oSQLDataReader("ExtraFieldID").ToString
-                        sExtraFieldId = sExtrFieldName
+                        sExtraFieldId = oSQLDataReader("ExtraFieldID").ToString
                         Exit While
                     End If
                 End While
@@ -1250,8 +1242,8 @@ Module ComSharedModule
                     oSQLDataReader = oSQLCommand.ExecuteReader
 
                     While oSQLDataReader.Read()
-                        sExtrFieldName = oSQLDataReader("ExtraValue").ToString
-                        If sExtrFieldName = sExtraValueStr Then
+                        sRowValueStr = oSQLDataReader("ExtraValue").ToString
+                        If sRowValueStr = sExtraValueStr Then
                             sExtraValueId = oSQLDataReader("ExtraValueID").ToString
                             Exit While
                         End If
@@ -1260,10 +1252,10 @@ Module ComSharedModule
                 End If
             End If
             If sExtraValueId <> "" Then
-                sMessage = "Extra field processed: " & sFieldValue & " with value:" & sExtraValueStr & ", found the ExtraValueId:" & sExtraValueId
+                sMessage = "Extra field processed: " & sInputFieldName & " with value:" & sExtraValueStr & ", found the ExtraValueId:" & sExtraValueId
                 WriteLogFiles(inText:=sMessage)
             Else
-                sMessage = "Extra field processed: " & sFieldValue & " with value:" & sExtraValueStr & ", ExtraValueId Not Found"
+                sMessage = "Extra field processed: " & sInputFieldName & " with value:" & sExtraValueStr & ", ExtraValueId Not Found"
                 WriteLogFiles(inText:=sMessage)
             End If
         Catch ex As Exception
@@ -1404,7 +1396,7 @@ Module ComSharedModule
     ''' "TaxReturn" and matches "tax return". Returns 0 when no row matches.
     ''' </summary>
     Friend Function GetAssignmentTypeIdByName(ByVal inAssignmentName As String) As Integer
-        Dim iAssignmentId As Integer
+        Dim iAssignmentTypeId As Integer
         Dim oSQLConnection As New SqlConnection(_MyobAEConnectionString)
         Dim oSQLCommand As New SqlCommand
         Dim oSQLDataReader As SqlDataReader
@@ -1419,7 +1411,7 @@ Module ComSharedModule
             oSQLCommand.Parameters.AddWithValue("@AssignmentName", inAssignmentName.Replace(" ", ""))
             oSQLDataReader = oSQLCommand.ExecuteReader
             If oSQLDataReader.Read Then
-                iAssignmentId = CType(oSQLDataReader("AssignmentTypeID").ToString, Integer)
+                iAssignmentTypeId = CType(oSQLDataReader("AssignmentTypeID").ToString, Integer)
             End If
             oSQLDataReader.Close()
         Catch ex As Exception
@@ -1437,7 +1429,7 @@ Module ComSharedModule
             End If
         End Try
 
-        Return iAssignmentId
+        Return iAssignmentTypeId
     End Function
     ''' <summary>
     ''' Inserts the document row inside the import transaction and returns the new DocumentID taken
@@ -1529,8 +1521,6 @@ Module ComSharedModule
         ' The mode is matched by the upper-case enum member name, such as "FSSERVER", not by its
         ' number. A mode of "2" or an unknown mode matches no Case and returns False with nothing
         ' logged. A source file that has already gone also returns False.
-        Dim bCopied As Boolean = False
-        Dim oMyobFileStoreAssembly As Assembly
         Dim sFileStoreMode As String = UCase(_DM_FILESTORE_MODE)
         Dim bResult As Boolean
         Dim oFileInfo As FileInfo
@@ -1754,7 +1744,7 @@ Module ComSharedModule
         ' this call.
         sRegKey = _sJalvoNixRegPath & _ELLERA_PRODUCTNAME & _sNikRegPath
         Try
-            sPBFilesPath = RegistryModule.ReadRegistry(HKEY.HKCU, sRegKey, "PBFilesFolder")
+            sPBFilesPath = RegistryModule.ReadRegistry(HKEY.HKCU, sRegKey, _sPBFilesKey)
         Catch ex As Exception
             _BPSERR = BPSERR.ERRGENERAL
             _BPSERRSTRING = ex.Message
@@ -1781,7 +1771,6 @@ Module ComSharedModule
         ' the x86 field, so only one field is ever set per call.
         Dim sDeployFolder As String = ""
         Dim sEmpId As String = ""
-        Dim sConnKey As String = ""
         Dim sUser As String = ""
 
         Try
@@ -2149,7 +2138,6 @@ Module ComSharedModule
         ' Files are collected only from folders that have no subfolders. Files sitting beside
         ' subfolders are skipped at every level. The list is appended to and never cleared here,
         ' and any error ends the scan silently.
-        Dim sFilesName As String = ""
         Dim dDirectoryInfo As DirectoryInfo
         Dim fFileInfo As FileInfo
 
@@ -2189,14 +2177,11 @@ Module ComSharedModule
     ''' "Documents" table.
     ''' </summary>
     Friend Function GetDocumentForValidation(ByVal inDocumentTitle As String, ByVal inContactId As String) As DataSet
-        Dim iAssignmentId As String
         Dim oSQLConnection As New SqlConnection(_MyobAEConnectionString)
         Dim oSQLCommand As New SqlCommand
         Dim oDS As DataSet
         Dim oSQLDataAdapter As SqlDataAdapter = Nothing
-        Dim sSQLQuery As String
 
-        iAssignmentId = 0
         oDS = New DataSet
         Try
             oSQLConnection.Open()
@@ -2285,10 +2270,9 @@ Module ComSharedModule
         ' there. Missing files and files not named ".xml" are skipped and still return True.
         Dim rootNode As XmlElement
         Dim rootNodeList As XmlNodeList
-        Dim nodeCollection As XmlNode
-        Dim collect As XmlNode
+        Dim ignoreListNode As XmlNode
+        Dim settingNode As XmlNode
         Dim ignoreFileExtensions As String()
-        Dim sTestingFile As String = ""
 
         Try
             WriteLogFiles(inText:="Validating other settings files in ... " & inPath, inErrorType:=ERRORTYPE.LOG, inLogFileType:=LOGFILETYPES.IMPORTER)
@@ -2323,28 +2307,28 @@ Module ComSharedModule
 
                         _aOfIgnoreFileExtensions = New ArrayList
                         'loop through the ignorelist node
-                        For Each nodeCollection In rootNodeList
+                        For Each ignoreListNode In rootNodeList
                             ' collect all filetypes that need to be ignored
-                            For Each collect In nodeCollection.ChildNodes
+                            For Each settingNode In ignoreListNode.ChildNodes
 
                                 ' check for backup file or not
-                                Select Case collect.Name
+                                Select Case settingNode.Name
                                     Case "backupfile"
-                                        If Not collect.InnerText = "" Then
-                                            WriteLogFiles(inText:="Backup files instead of delete ..." & collect.InnerText,
+                                        If Not settingNode.InnerText = "" Then
+                                            WriteLogFiles(inText:="Backup files instead of delete ..." & settingNode.InnerText,
                                                           inErrorType:=ERRORTYPE.LOG, inLogFileType:=LOGFILETYPES.IMPORTER)
                                             ' The text is converted to Boolean, so it must be
                                             ' True, False or a number. Any other text throws, and
                                             ' the method logs the error and returns False.
-                                            _bBackupTheFileFirst = collect.InnerText
+                                            _bBackupTheFileFirst = settingNode.InnerText
                                         Else
                                             _bBackupTheFileFirst = False
                                         End If
 
                                     Case "backupfilepath"
-                                        If Not collect.InnerText = "" Then
-                                            _sBackupFileLocation = collect.InnerText
-                                            WriteLogFiles(inText:="Backup files directory path ..." & collect.InnerText,
+                                        If Not settingNode.InnerText = "" Then
+                                            _sBackupFileLocation = settingNode.InnerText
+                                            WriteLogFiles(inText:="Backup files directory path ..." & settingNode.InnerText,
                                                           inErrorType:=ERRORTYPE.LOG, inLogFileType:=LOGFILETYPES.IMPORTER)
                                         Else
                                             ' An empty backupfilepath falls back to a folder under
@@ -2361,18 +2345,18 @@ Module ComSharedModule
                                         End If
 
                                     Case "extensions"
-                                        If Not collect.InnerText = "" Then
+                                        If Not settingNode.InnerText = "" Then
                                             ' An empty extensions element keeps the list from an
                                             ' earlier element or an earlier call. Entries are
                                             ' split on ; : # @ and space, so "tmp; db#ini" gives
                                             ' tmp, db and ini. Empty entries and duplicates are
                                             ' dropped.
-                                            _sFullIgnoreFileExtensions = collect.InnerText
+                                            _sFullIgnoreFileExtensions = settingNode.InnerText
                                         End If
                                         ' pass the reaname text from the extensions attributes
                                         ignoreFileExtensions = _sFullIgnoreFileExtensions.Split(_aIgnoreListSplitParam)
 
-                                        WriteLogFiles(inText:="Ignore extension lists: " & collect.InnerText & " ...",
+                                        WriteLogFiles(inText:="Ignore extension lists: " & settingNode.InnerText & " ...",
                                                       inErrorType:=ERRORTYPE.LOG, inLogFileType:=LOGFILETYPES.IMPORTER)
 
                                         If Not ignoreFileExtensions Is Nothing Then
